@@ -1,0 +1,51 @@
+Option Explicit On
+Option Strict On
+
+Public Class CYRIBEX_Exif_MakerNote_Olympus
+    Implements IDisposable
+
+#Region "Dispose"
+    Public Overridable Overloads Sub Dispose() Implements System.IDisposable.Dispose
+        Try
+
+        Catch ex As Exception
+        End Try
+    End Sub
+#End Region
+
+    Private Cls_TEncode As System.Text.Encoding = System.Text.Encoding.UTF8
+    Private BlnCls_ChangeDataKind As Boolean = False
+    ''' <summary>
+    ''' Both preview fields start at -1, and the properties return -1 until something in this class
+    ''' sets them.
+    ''' </summary>
+    Private IntCls_ThumbnailJPEG_STATE As Integer = -1
+    Public ReadOnly Property PreviewImageStartState() As Integer
+        Get
+            Return IntCls_ThumbnailJPEG_STATE
+        End Get
+    End Property
+    Private IntCls_ThumbnailJPEG_SIZE As Integer = -1
+    Public ReadOnly Property PreviewImageSize() As Integer
+        Get
+            Return IntCls_ThumbnailJPEG_SIZE
+        End Get
+    End Property
+
+    Public Function SetMakerNote_Olympus(ByVal IntVal_Offset As Integer,
+                                ByVal ByteVal_AllExifInfo() As Byte, ByRef ClsRef_MakerNote As CYRIBEX_Exif_MakerNote,
+                                ByVal LngVal_EntryOffset As Long, ByVal StrVal_Model As String) As Boolean
+
+        ' Preset to False so that a swallowed exception reports failure to the caller instead of a
+        ' partial success.
+        SetMakerNote_Olympus = False
+
+        Try
+
+        Catch ex As Exception
+        End Try
+
+    End Function
+
+
+End Class

@@ -1,0 +1,31 @@
+Option Explicit On
+Option Strict On
+
+Public Class CYRIBEX_Exif_MakerNote_Sony
+    Implements IDisposable
+
+#Region "Dispose"
+    Public Overridable Overloads Sub Dispose() Implements System.IDisposable.Dispose
+        Try
+
+        Catch ex As Exception
+        End Try
+    End Sub
+#End Region
+
+    Public Function SetMakerNote_Sony(ByVal IntVal_Offset As Integer,
+                                ByVal ByteVal_AllExifInfo() As Byte, ByRef ClsRef_MakerNote As CYRIBEX_Exif_MakerNote,
+                                ByVal LngVal_EntryOffset As Long, ByVal StrVal_Model As String) As Boolean
+
+        ' Preset to False so that a swallowed exception reports failure to the caller instead of
+        ' success.
+        SetMakerNote_Sony = False
+
+        Try
+
+        Catch ex As Exception
+        End Try
+
+    End Function
+
+End Class

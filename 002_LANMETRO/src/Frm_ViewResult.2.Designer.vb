@@ -1,0 +1,51 @@
+Partial Class Frm_ViewResult
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As MenuStrip
+    Friend WithEvents StatusStrip1 As StatusStrip
+    Friend WithEvents SC_All As SplitContainer
+    Friend WithEvents P_ListAll As Panel
+    Friend WithEvents SC_OneItem As SplitContainer
+    Friend WithEvents P_OneItem_1 As Panel
+    Friend WithEvents P_OneItem_2 As Panel
+    Friend WithEvents Lbl_Csv_File As Label
+    Friend WithEvents Txt_Csv_File As TextBox
+    Friend WithEvents TSMI_File As ToolStripMenuItem
+    Friend WithEvents TSMI_File_Close As ToolStripMenuItem
+    Friend WithEvents TSMI_View As ToolStripMenuItem
+    Friend WithEvents TSMI_View_Csv As ToolStripMenuItem
+    Friend WithEvents BackgroundWorker1 As System.ComponentModel.BackgroundWorker
+    Friend WithEvents Txt_Key As TextBox
+    Friend WithEvents P_Page As Panel
+    Friend WithEvents Lbl_DataCount As Label
+    Friend WithEvents Lbl_PageNo As Label
+    Friend WithEvents Cmb_List As ComboBox
+    Friend WithEvents TSMI_CSV_File As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
+    Friend WithEvents Btn_Left As Button
+    Friend WithEvents Btn_Right As Button
+    Friend WithEvents ToolStripStatusLabel1 As ToolStripStatusLabel
+    Friend WithEvents TSMI_Tool As ToolStripMenuItem
+    Friend WithEvents TSMI_Option As ToolStripMenuItem
+    Friend WithEvents P_Value As Panel
+    Friend WithEvents Lbl_Msg As Label
+    Friend WithEvents Lbl_Value As Label
+    Friend WithEvents Lbl_ListTitle As Label
+    Friend WithEvents TSMI_View_ItemAllVisible As ToolStripMenuItem
+    Friend WithEvents Timer_PicRefresh As Timer
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents TSMI_PrtScr01 As ToolStripMenuItem
+    Friend WithEvents Btn_ScreenShot As Button
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents Lbl_Value2 As Label
+    Friend WithEvents ToolStripProgressBar1 As ToolStripProgressBar
+    Friend WithEvents Timer_Start As Timer
+    Friend WithEvents GrayToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents RGBToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ITURRecBT601ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ZoomToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ShrinkToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ShrinkToolStripMenuItem_0_1 As ToolStripMenuItem
+    Friend WithEvents ShrinkToolStripMenuItem_0 As ToolStripMenuItem
+End Class

@@ -213,14 +213,14 @@ namespace CsOSIDLibrary
 
                 if (bLastSeparatorChar)
                 {
-                    if (ret.EndsWith(Path.DirectorySeparatorChar) == false)
+                    if (ret.EndsWith(Path.DirectorySeparatorChar.ToString()) == false)
                     {
                         ret += Path.DirectorySeparatorChar.ToString();
                     }
                 }
                 else
                 {
-                    if (ret.EndsWith(Path.DirectorySeparatorChar) == true)
+                    if (ret.EndsWith(Path.DirectorySeparatorChar.ToString()) == true)
                     {
                         ret = ret.Substring(0, ret.Length - 1);
                     }

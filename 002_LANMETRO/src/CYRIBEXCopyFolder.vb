@@ -347,7 +347,7 @@ Partial Public Class CYRIBEXFile
                             Cls_FileAndFolder_GetListFolderCount.GetFileFolderCount( _
                                     StrVal_SourceFolder, _
                                     Nothing, BlnVal_SubFolder, _
-                                    FileAttributes.None, FileAttributes.None, FileAttributes.System, _
+                                    CType(0, FileAttributes), CType(0, FileAttributes), FileAttributes.System, _
                                     AddressOf CopyFolder_FileFolderCountOneFileCallBack, _
                                     Nothing, AddressOf CopyFolder_FileFolderCountEndCallBack)
                         End If
@@ -366,7 +366,7 @@ Partial Public Class CYRIBEXFile
                     'ファイル検索開始
                     BlnRtn = Cls_FileAndFolder_GetList.GetFileList( _
                        StrVal_SourceFolder, Nothing, BlnVal_SubFolder, _
-                        FileAttributes.None, FileAttributes.None, FileAttributes.System, _
+                        CType(0, FileAttributes), CType(0, FileAttributes), FileAttributes.System, _
                         AddressOf CopyFolder_OneFileCallBack, _
                         Nothing, AddressOf CopyFolder_OneAllFolderCallBack, _
                         AddressOf CopyFolder_EndCallBack, False)

@@ -81,6 +81,7 @@ Partial Public Class CYRIBEXFile
         Public Enum CYRIBEX_CREATE_FOLDER_STYLE
             CreateAll = 0
             CreateFileFolder = 1
+            CopyFolder_NoCheck_CreateFolder = 2
         End Enum
 
         ''' <summary>

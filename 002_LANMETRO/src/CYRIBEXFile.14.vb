@@ -421,11 +421,20 @@ Partial Public Class CYRIBEXFile
         NotSelect = 0
         SelectCopyFile = 1
         SelectCopyFolder = 2
+        Label = 3
+        TextBox = 4
+        ProgressBar = 5
+        SplitProgressBar = 6
+        ProgressControl = 7
+        CopyFolderChack = 8
+        CYRIBEXForm_FileCopy_Label = 9
+        CYRIBEXForm_FileCopy_Progress = 10
     End Enum
 
     Public Enum CYRIBEX_DispControl_Style As Integer
         ProgressBar = 0
         ChangeText = 1
+        NotControl = 2
     End Enum
 
     Public Enum CYRIBEX_DispControl_TextStyle As Integer
@@ -478,6 +487,38 @@ Partial Public Class CYRIBEXFile
     Public Enum CYRIBEX_File_Run_Style As Integer
         NotRunning = 0
         Running = 1
+        [Stop] = 2
+    End Enum
+
+    ''' <summary>FILE_GET_INFO.Int_SearchPatternStyle (0:指定なし 1:指定1つ 2:指定複数)</summary>
+    Public Enum CYRIBEX_FILE_SEARCH_PATTERN_STYLE As Integer
+        UnKnown = 0
+        Wc_Or = 2
+    End Enum
+
+    ''' <summary>NSDFILE_GET_INFO_2.Int_SearchPatternStyle (0:指定なし 1:指定1つ 2:指定複数)</summary>
+    Public Enum CYRIBEX_FILE_GET_INFO_SEARCH_PATTERN_STYLE As Integer
+        SimpleHitiAster = 0
+        WildCard = 2
+    End Enum
+
+    ''' <summary>抽出区分(ファイルサイズ) [1:指定ファイルサイズ以下 4:指定ファイルサイズ以上]</summary>
+    Public Enum CYRIBEX_FILE_INFO_SELECT_STYLE As Integer
+        NOT_INSIDE = 1
+        NOT_OVER = 4
+    End Enum
+
+    ''' <summary>詳細取得(ファイル日付) [1:更新日付 2:作成日付]</summary>
+    Public Enum FILE_INFO_GET_DATE_KIND As Integer
+        LastWriteTime = 1
+        CreationTime = 2
+    End Enum
+
+    ''' <summary>検索(ファイル日付) [2:ｎ月前まで 3:ｎ日前まで 11:FROM~TO]</summary>
+    Public Enum FILE_INFO_GET_DATE_SELECT_STYLE As Integer
+        MonthBefore = 2
+        DayBefore = 3
+        DayBefore_DayEnd = 11
     End Enum
 
     Public Enum CYRIBEX_FolderList_Sort_Style As Integer

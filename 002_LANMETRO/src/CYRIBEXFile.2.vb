@@ -689,8 +689,8 @@ End_Step:
             ' Passes FileAttributes.None for both masks and True for folder access.
             BlnRet = GetFolderList(StrVal_Path,
                                       BlnVal_SubFolder,
-                                      System.IO.FileAttributes.None,
-                                      System.IO.FileAttributes.None,
+                                      CType(0, System.IO.FileAttributes),
+                                      CType(0, System.IO.FileAttributes),
                                       True,
                                       EventVal_GetFolderListOneAdd,
                                       EventVal_GetFolderListEnd, BlnVal_Synchronization)

@@ -375,7 +375,7 @@ Partial Public Class CYRIBEXFile
         If String.IsNullOrEmpty(StrLocal_SearchPattern) = False Then
           ' This splits on StrCls_SearchPatterndelimiter and drops empty pieces. With a delimiter
           ' of ";", "*.txt;;*.csv" gives two patterns.
-          Dim StrLocal_SearchPatternArray() As String = StrLocal_SearchPattern.Split(StrCls_SearchPatterndelimiter, StringSplitOptions.None)
+          Dim StrLocal_SearchPatternArray() As String = StrLocal_SearchPattern.Split({StrCls_SearchPatterndelimiter}, StringSplitOptions.None)
           Dim StrLocal_SearchPatternArray2() As String = Nothing
           Dim IntLocal_SearchPatternArray2Count As Integer = 0
           For Each StrLocal_SearchPattern1 As String In StrLocal_SearchPatternArray

@@ -317,7 +317,7 @@ Partial Public Class CYRIBEXFile
                 ElseIf StrVal_Path.IndexOf(Path.VolumeSeparatorChar) = -1 Then
                     'スペシャルオプション
                     Dim blnWk_Flag As Boolean = False
-                    For Each objWk_P As DriveInfo In DriveInfo.GetDrives
+                    For Each objWk_P As System.IO.DriveInfo In System.IO.DriveInfo.GetDrives
                         ' A bare drive letter such as "d" or " D " is matched, ignoring case,
                         ' against names like "D:\". An unmatched name falls through unchanged and
                         ' is tried as a network path below.

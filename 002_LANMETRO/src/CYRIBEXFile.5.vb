@@ -205,7 +205,7 @@ Partial Public Class CYRIBEXFile
         ''' <summary>
         ''' 返すファイル・フォルダーの条件 (RecurselateUpで設定)
         ''' </summary>
-        Public Int_Attributes As FileAttributes = FileAttributes.None
+        Public Int_Attributes As FileAttributes = CType(0, FileAttributes)
         ''' <summary>
         ''' 除外するファイル・フォルダーの条件 (RecurselateUpで設定)
         ''' </summary>
@@ -606,7 +606,7 @@ Partial Public Class CYRIBEXFile
                 BlnL_RetVal = Cls_FileAndFolder_GetList.GetFileList(StrVal_Folder,
                                                         Nothing,
                                                         BlnVal_SubFolder,
-                                                        FileAttributes.None, FileAttributes.None,
+                                                        CType(0, FileAttributes), CType(0, FileAttributes),
                                                         FileAttributes.System,
                                                         AddressOf GetFolderSize_OneFileCallBack,
                                                         AddressOf GetFolderSize_OneFolderCallBack,

@@ -607,7 +607,7 @@ Partial Public Class CYRIBEXFile
     ''' <param name="BlnVal_LastSeparatorChar">True:最後が半角の\、False:最後には半角の\は付与しない</param>
     ''' <returns>パス部分のみ</returns>
     ''' <remarks></remarks>
-    Public Function GetFolderPath(ByVal StrVal_FullPathName As String, ByVal BlnVal_LastSeparatorChar As Boolean) As String
+    Public Function GetFolderPath(ByVal StrVal_FullPathName As String, Optional ByVal BlnVal_LastSeparatorChar As Boolean = False) As String
         Dim StrRet_Path As String = Nothing
         Try
             '   調べ物

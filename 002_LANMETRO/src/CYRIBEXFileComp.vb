@@ -96,7 +96,7 @@ Public Class CYRIBEXFileComp
         Private BlnCls_Comp_File_Attribute As Boolean = False
         ' すべての属性を比較
         Private BlnCls_Comp_File_AllAttribute As Boolean = False
-        Private IntCls_CompFileAttribute As IO.FileAttributes = IO.FileAttributes.None
+        Private IntCls_CompFileAttribute As IO.FileAttributes = CType(0, IO.FileAttributes)
 
         ' 比較方法、作成日時
         Private BlnCls_CreateDate As Boolean = False

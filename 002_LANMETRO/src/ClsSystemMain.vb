@@ -14,6 +14,12 @@ Public Class ClsSystemMain
         TwoFolders = 1
         PictureFolder = 2
     End Enum
+    ''' <summary>取得方法（Int_GetFileStyle の値。PG_GET_FILE_STYLE と同じ数値）</summary>
+    Public Enum PG_GETFILE_STYLE
+        GetFileStyle_1File = PG_GET_FILE_STYLE.SelectTwoFiles
+        GetFileStyle_Folder = PG_GET_FILE_STYLE.TwoFolders
+        GetFileStyle_Reresh = PG_GET_FILE_STYLE.PictureFolder
+    End Enum
     ''' <summary>
     ''' Int_RunSpecial_001 stores this as an Integer, so the file holds 0 to 3 and the numbers
     ''' must stay fixed.
@@ -23,6 +29,13 @@ Public Class ClsSystemMain
         Style_Level1 = 1
         Style_Level2 = 2
         Style_Level3 = 3
+    End Enum
+    ''' <summary>特別実行番号（Int_RunSpecial_001 の値。CYRIBEX_SPECIAL_001_STYLE と同じ数値）</summary>
+    Public Enum PG_RUN_SPECIAL_NO
+        RUNOK = CYRIBEX_SPECIAL_001_STYLE.Style_Nothing
+        RUN_SPECIAL_001 = CYRIBEX_SPECIAL_001_STYLE.Style_Level1
+        RUN_SPECIAL_002 = CYRIBEX_SPECIAL_001_STYLE.Style_Level2
+        RUN_SPECIAL_003 = CYRIBEX_SPECIAL_001_STYLE.Style_Level3
     End Enum
     ''' <summary>
     ''' Int_DataView_Sort writes this type to XML by member name, so members must keep their

@@ -223,6 +223,7 @@ Partial Public Class Cls_Main
         End Sub
     End Class
 
+#If False Then
     Public Class Zenvavex_WindowState
         Public WindowState As Integer '//サイズ状態
         Public Top As Integer '//上位置
@@ -230,6 +231,7 @@ Partial Public Class Cls_Main
         Public Height As Integer '//高さ
         Public Width As Integer '//幅
     End Class
+#End If
 
     ''' <summary>ファイル比較ビュー状態クラス</summary>
     <XmlRoot("NRVI")> Public Class ZenvavexResultViewInfo

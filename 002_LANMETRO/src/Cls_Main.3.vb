@@ -5,8 +5,9 @@ Imports System.Security.Cryptography
 
 Partial Public Class Cls_Main
 
-    Partial Public Class NSD_ChangeCodeTable
+    Partial Public Class CYRIBEX_ChangeCodeTable
 
+#If False Then
         ''' <summary>
         ''' Substitution table, indexed by the input byte and holding the output byte. The shown
         ''' code never allocates it, so it must already have at least 256 elements (indices &amp;H00
@@ -14,6 +15,7 @@ Partial Public Class Cls_Main
         ''' so only the table from the method that ran last is in effect.
         ''' </summary>
         Private ByteCls_Data() As Byte
+#End If
 
         ''' <summary>
         ''' Fills the table with the first permutation. Each line has the form table(input) =

@@ -1,10 +1,10 @@
 Imports System.Reflection.Emit
 Imports LANMETRO.Cls_Main.DataReturnDefinition.TranslateDefinitionItem
-Imports LANMETRO.Cls_Main.NSD_ChangeCodeTable
+Imports LANMETRO.Cls_Main.CYRIBEX_ChangeCodeTable
 
 
 Partial Public Class Cls_Main
-    Partial Public Class NSD_ChangeCodeTable
+    Partial Public Class CYRIBEX_ChangeCodeTable
         ''' <summary>
         ''' Fills ByteCls_Data with the first fixed table: after it runs, ByteCls_Data(index) gives
         ''' the coded value for that index. Each line writes one index, and the values run 0 to 255

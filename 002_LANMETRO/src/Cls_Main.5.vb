@@ -1,5 +1,5 @@
 Partial Public Class Cls_Main
-    Partial Public Class NSD_ChangeCodeTable
+    Partial Public Class CYRIBEX_ChangeCodeTable
 
         ''' <summary>
         ''' Writes one fixed table into ByteCls_Data: each assignment places one output value at one

@@ -1,5 +1,5 @@
 Partial Public Class Cls_Main
-    Partial Public Class NSD_ChangeCodeTable
+    Partial Public Class CYRIBEX_ChangeCodeTable
 
 #Region "変数"
 #End Region

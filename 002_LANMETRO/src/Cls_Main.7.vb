@@ -1074,7 +1074,7 @@ Partial Public Class Cls_Main
         ''' Starts as None, so an entry whose attributes were never set reads as having no attribute
         ''' flags.
         ''' </summary>
-        Public F_Attributes As FileAttributes = FileAttributes.None
+        Public F_Attributes As FileAttributes = CType(0, FileAttributes)
         Public F_CreationTime As DateTime
         Public F_LastAccessTime As DateTime
         Public F_LastWriteTime As DateTime
@@ -1119,7 +1119,7 @@ Partial Public Class Cls_Main
         ''' Set only when a sort actually runs, so a list of 0 or 1 items leaves the previous style
         ''' in place.
         ''' </summary>
-        Private IntCls_SortStyle As CYRIBEX_Comp_File_Sort_Style
+        Private IntCls_SortStyle As NSD_Comp_File_Sort_Style
         ''' <summary>
         ''' Reset to zero at the start of every SortFileList call, so counts do not carry over
         ''' between sorts.
@@ -1169,7 +1169,7 @@ Partial Public Class Cls_Main
         ''' pointing at it will not see the sort. If ClsRef_FileInfo is Nothing, the first Clone
         ''' throws, the exception is swallowed, and the caller's reference stays Nothing.
         ''' </summary>
-        Friend Sub SortFileList(ByRef ClsRef_FileInfo As ArrayList, IntVal_SortStyle As CYRIBEX_Comp_File_Sort_Style, ByRef ClsRef_Lable As Label)
+        Friend Sub SortFileList(ByRef ClsRef_FileInfo As ArrayList, IntVal_SortStyle As NSD_Comp_File_Sort_Style, ByRef ClsRef_Lable As Label)
 
 
             ' Any failure, including during the sort itself, ends up in the empty Catch. In that

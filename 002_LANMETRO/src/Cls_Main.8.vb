@@ -36,9 +36,9 @@ Partial Public Class Cls_Main
             Try
                 If IntVal_MinIndex + IntVal_MaxIndex > 0 Then
                     '取得基準值(中間值)
-                    Dim Cls_FileInfo_Base As NSDCompListItem = CType(Cls_FileInfo((IntVal_MinIndex + IntVal_MaxIndex) \ 2), NSDCompListItem)
+                    Dim Cls_FileInfo_Base As CYRIBEXCompListItem = CType(Cls_FileInfo((IntVal_MinIndex + IntVal_MaxIndex) \ 2), CYRIBEXCompListItem)
                     Dim i, j As Integer
-                    Dim Tmp As NSDCompListItem
+                    Dim Tmp As CYRIBEXCompListItem
                     i = IntVal_MinIndex : j = IntVal_MaxIndex
                     Do
                         '// 掃描串列〈左車
@@ -55,7 +55,7 @@ Partial Public Class Cls_Main
                                     Cls_SerachResult = -1
                                 Else
                                     If Cls_FileInfo(i).EqualFileNo = Cls_FileInfo_Base.EqualFileNo Then
-                                        Dim Date_Diff As New NSDDate.NSDDateDiff
+                                        Dim Date_Diff As New CYRIBEXDate.CYRIBEXDateDiff
                                         ' With NoSort the result stays 0 for items in the pivot's
                                         ' group, so the scan stops there.
                                         Select Case IntCls_SortStyle
@@ -128,7 +128,7 @@ Partial Public Class Cls_Main
                                     Cls_SerachResult = 1
                                 Else
                                     If Cls_FileInfo(j).EqualFileNo = Cls_FileInfo_Base.EqualFileNo Then
-                                        Dim Date_Diff As New NSDDate.NSDDateDiff
+                                        Dim Date_Diff As New CYRIBEXDate.CYRIBEXDateDiff
                                         Select Case IntCls_SortStyle
                                             Case NSD_Comp_File_Sort_Style.Size_Large
                                                 If Cls_FileInfo(j).FInfo.Length < Cls_FileInfo_Base.FInfo.Length Then
@@ -182,7 +182,7 @@ Partial Public Class Cls_Main
                         Loop
                         '====================================================================
                         If i < j Then
-                            Tmp = CType(Cls_FileInfo(j), NSDCompListItem)
+                            Tmp = CType(Cls_FileInfo(j), CYRIBEXCompListItem)
                             Cls_FileInfo(j) = Cls_FileInfo(i)
                             Cls_FileInfo(i) = Tmp
                             i += 1
@@ -236,7 +236,7 @@ Partial Public Class Cls_Main
         ''' object.
         ''' </summary>
         Private Cls_FileInfo As ArrayList = Nothing
-        Private IntCls_SortStyle As NSD_FILE_SEARCH_SORT_STYLE = NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
+        Private IntCls_SortStyle As CYRIBEX_FILE_SEARCH_SORT_STYLE = CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
         Private IntCls_ComparisonType As StringComparison = StringComparison.Ordinal
         Private LngCls_SortRuningCounter As Long = 0
         Private Cls_SortRuningCounterLabel As Label = Nothing
@@ -294,7 +294,7 @@ Partial Public Class Cls_Main
         ''' sorted list. Errors are swallowed, and in that case the caller's variable may be left
         ''' unchanged.
         ''' </summary>
-        Public Sub SortFileList(ByRef ClsRef_FileInfo As ArrayList, ByVal IntVal_SortStyle As NSD_FILE_SEARCH_SORT_STYLE, ByVal IntVal_ComparisonType As StringComparison, ByRef ClsRef_Lable As Label)
+        Public Sub SortFileList(ByRef ClsRef_FileInfo As ArrayList, ByVal IntVal_SortStyle As CYRIBEX_FILE_SEARCH_SORT_STYLE, ByVal IntVal_ComparisonType As StringComparison, ByRef ClsRef_Lable As Label)
             Try
                 ' A True left over from an earlier run is cleared here so this run starts
                 ' unstopped.

@@ -358,7 +358,7 @@ Partial Public Class Cls_Main
                 ' AsyncState must be the CYRIBEX_SORT_FILE_LIST_INFO passed at BeginInvoke, since
                 ' it carries the delegate needed for EndInvoke.
                 Dim BClsSortFileList_Info As CYRIBEX_SORT_FILE_LIST_INFO = DirectCast(Ar.AsyncState, CYRIBEX_SORT_FILE_LIST_INFO)
-                Dim ADelegate_SortFileList As SortFileList_StartHandler = BClsSortFileList_Info.Delegate_SortFileList
+                Dim ADelegate_SortFileList As SortFileList_Invoke = BClsSortFileList_Info.Delegate_SortFileList
 
                 '*****************************************************************
                 ' 同期処理が終わるまで待機する

@@ -862,7 +862,7 @@ Retry:
                     ' duplicate-number name.
                     Case CYRIBEX_Csv_Out_Kind.EqualFileNo
                         Select Case IntVal_RunKind
-                            Case CYRIBEX_Run_Kind.SameFileList
+                            Case CYRIBEX_Run_Kind.Run_EqualFile
                                 StrLoc_Item = "同一ファイル番号"
                             Case Else
                                 StrLoc_Item = "№"
@@ -935,6 +935,7 @@ Retry:
     ''' <returns>string()=ファイルのアクセス権、Nothing=なし</returns>
     Public Function GetFileAccessInfo(ByVal StrVal_PathName As String) As String()
         GetFileAccessInfo = Nothing
+        Dim StrRet_Data() As String = Nothing   '戻り値
 
         Try
 
@@ -952,14 +953,14 @@ Retry:
                     ' and the result stays Nothing.
                     If String.IsNullOrEmpty(StrLoc_Access) = True Then
                         If ClsLoc_One Is Nothing Then
-                            ReDim Preserve GetFileAccessInfo(IntLoc_Cn)
-                            GetFileAccessInfo(IntLoc_Cn) = "-"
+                            ReDim Preserve StrRet_Data(IntLoc_Cn)
+                            StrRet_Data(IntLoc_Cn) = "-"
                             IntLoc_Cn = IntLoc_Cn + 1
                         Else
 
                             If ClsLoc_One.AccessInfo Is Nothing Then
-                                ReDim Preserve GetFileAccessInfo(IntLoc_Cn)
-                                GetFileAccessInfo(IntLoc_Cn) = "アクセス権なし(なし)"
+                                ReDim Preserve StrRet_Data(IntLoc_Cn)
+                                StrRet_Data(IntLoc_Cn) = "アクセス権なし(なし)"
                                 IntLoc_Cn = IntLoc_Cn + 1
                             Else
 
@@ -982,8 +983,8 @@ Retry:
 
                                         End With
 
-                                        ReDim Preserve GetFileAccessInfo(IntLoc_Cn)
-                                        GetFileAccessInfo(IntLoc_Cn) = StrLoc_Access
+                                        ReDim Preserve StrRet_Data(IntLoc_Cn)
+                                        StrRet_Data(IntLoc_Cn) = StrLoc_Access
                                         IntLoc_Cn = IntLoc_Cn + 1
                                     Next
 
@@ -997,8 +998,8 @@ Retry:
                 Else
                     ' A failed lookup gives a single "-" element, the same as an empty share
                     ' entry.
-                    ReDim Preserve GetFileAccessInfo(IntLoc_Cn)
-                    GetFileAccessInfo(IntLoc_Cn) = "-"
+                    ReDim Preserve StrRet_Data(IntLoc_Cn)
+                    StrRet_Data(IntLoc_Cn) = "-"
                     IntLoc_Cn = IntLoc_Cn + 1
                 End If
 
@@ -1007,6 +1008,7 @@ Retry:
         Catch ex As Exception
             'システムエラーが発生しました。
         End Try
+        GetFileAccessInfo = StrRet_Data
 
     End Function
 

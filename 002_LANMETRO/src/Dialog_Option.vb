@@ -14,6 +14,7 @@ Public Class Dialog_Option
         Style_ViewResult = 1
     End Enum
 
+#If False Then
     ''' <summary>
     ''' ToString returns _Text, which is what a ComboBox displays for the item.
     ''' </summary>
@@ -29,6 +30,7 @@ Public Class Dialog_Option
             Return _Text
         End Function
     End Class
+#End If
 
 #End Region
 #Region "変数定義"
@@ -143,7 +145,7 @@ Public Class Dialog_Option
 
                         Dim EncodeVal As Encoding = tmp_Info.GetEncoding()
 
-                        Dim addItem As NSDPG_Main.CYRIBEX_EncodeInfo = New NSDPG_Main.CYRIBEX_EncodeInfo(
+                        Dim addItem As CYRIBEXClass.CYRIBEX_EncodeInfo = New CYRIBEXClass.CYRIBEX_EncodeInfo(
                             EncodeVal.EncodingName,
                             EncodeVal
                             )
@@ -329,7 +331,7 @@ Public Class Dialog_Option
                 With Cmb_Encode
                     ' The Encoding object is stored first and the code page is derived from it, so
                     ' both settings always agree. Loading matches on the code page.
-                    CYRIBEXPgCliantCls.Enc_CsvEncodeing = (CType(.Items.Item(.SelectedIndex), NSDPG_Main.CYRIBEX_EncodeInfo)).Encode
+                    CYRIBEXPgCliantCls.Enc_CsvEncodeing = (CType(.Items.Item(.SelectedIndex), CYRIBEXClass.CYRIBEX_EncodeInfo)).Encode
                 End With
 
                 CYRIBEXPgCliantCls.Int_CsvEncodeing = CYRIBEXPgCliantCls.Enc_CsvEncodeing.CodePage

@@ -1,4 +1,4 @@
-Imports NSDClass
+Imports LANMETRO.CYRIBEXClass
 
 Public Class Dialog_SelectAddress
     Private StrCls_Address() As String = Nothing
@@ -64,7 +64,7 @@ Public Class Dialog_SelectAddress
             '----------------------------------------------------------------------------------------
             '初期表示
             '----------------------------------------------------------------------------------------
-            Using FormState As New NSD_ControlStateInfo
+            Using FormState As New CYRIBEX_ControlStateInfo
                 FormState.GetInitState(Me)
                 FormState.SetStateStyle(ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo.Cls_DispSize.Int_DispSize)
                 SngPub_DispSizeRate = FormState.GetStateRate(ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo.Cls_DispSize.Int_DispSize)
@@ -73,9 +73,9 @@ Public Class Dialog_SelectAddress
             '----------------------------------------------------------------------------------------
             'フォームスタートポジション
             '----------------------------------------------------------------------------------------
-            Using OBJ_FrmStartPos As New NSD_WindowsStartPosition
+            Using OBJ_FrmStartPos As New CYRIBEX_WindowsStartPosition
                 ' Runs after the display-size styling, so the sized window is the one positioned.
-                OBJ_FrmStartPos.SetPosition(Me, NSD_WindowsStartPosition.NSD_FORM_START_POSITION.POSITION_CENTER)
+                OBJ_FrmStartPos.SetPosition(Me, CYRIBEX_WindowsStartPosition.CYRIBEX_FORM_START_POSITION.POSITION_CENTER)
             End Using
 
         Catch ex As Exception

@@ -25,7 +25,7 @@ Partial Public Class Frm_Main
                 BlnPub_RestStarting = True
                 ' Choosing No here clears the reset flag, so Init then reads the saved settings as
                 ' usual. The flag has to be settled before Init runs.
-                If NSDMsgBox("全ての設定を初期状態に戻して起動します。" & vbCrLf & "よろしいですか？", MessageBoxButtons.YesNo, CstClsStr_SystemName, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, Nothing) = DialogResult.No Then
+                If CYRIBEXMsgBox("全ての設定を初期状態に戻して起動します。" & vbCrLf & "よろしいですか？", MessageBoxButtons.YesNo, CstClsStr_SystemName, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, Nothing) = DialogResult.No Then
                     BlnPub_RestStarting = False
                 End If
             Else
@@ -84,7 +84,7 @@ Partial Public Class Frm_Main
             setMainDisposition(False)
             ClsPub_PgInfo.Str_SystemClientDataFolder = GetPgCommonDataFolder(True, Nothing, Nothing, False, Nothing)
 
-            Using Rec_File As New NSDFile
+            Using Rec_File As New CYRIBEXFile
 
                 'PgInfoファイル名をセットする
                 StrPub_PgInfoFileName = Rec_File.AddLastDirectorySeparatorChar(GetPgCommonDataFolder(True, Nothing, Nothing, False, Nothing))
@@ -102,7 +102,7 @@ Partial Public Class Frm_Main
             End If
             '各種フォルダ作成 2019/06/26 start
             '作成したフォルダの参照を追加 2019/07/31
-            Using Rec_File As New NSDFile
+            Using Rec_File As New CYRIBEXFile
                 ' An error here skips the remaining folders. A path that has already been stored
                 ' in the client info stays set even if its folder was not created.
                 Try

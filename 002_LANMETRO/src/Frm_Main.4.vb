@@ -6,7 +6,7 @@ Imports CsOSIDLibrary.CsCommon.Instlib
 Partial Public Class Frm_Main
     Inherits System.Windows.Forms.Form
 
-    Private Sub Btn_Run_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Btn_Run_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Run.Click
         Dim iRes As Integer = 0
         Try
             ' The same button starts and stops a run. The flag is set at the start of a run and
@@ -418,7 +418,7 @@ Partial Public Class Frm_Main
     ''' Runs on the worker thread, so it must not touch controls. The return code from Run_Sub
     ''' travels through e.Result to RunWorkerCompleted.
     ''' </summary>
-    Private Sub BackgroundWorker1_DoWork(sender As Object, e As DoWorkEventArgs)
+    Private Sub BackgroundWorker1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim iRes As Integer = 0
         Dim st_OSID_info As CsOSIDLibrary.OSID_Info
         Try
@@ -437,7 +437,7 @@ Partial Public Class Frm_Main
     ''' carries the OSID_Info with the counters. Stage 5 swaps the marquee for the two bars, and
     ''' stage 6 must come before stage 7 because it sets the maxima that SetPBarValue works against.
     ''' </summary>
-    Private Sub BackgroundWorker1_ProgressChanged(sender As Object, e As ProgressChangedEventArgs)
+    Private Sub BackgroundWorker1_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
 
         Dim st_Main As CsOSIDLibrary.OSID_Info
 
@@ -548,7 +548,7 @@ Partial Public Class Frm_Main
     ''' Runs on the UI thread once DoWork returns. e.Cancelled is True only if the DoWork side set
     ''' e.Cancel, and that maps to code 90001.
     ''' </summary>
-    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         Dim iRes As Integer
         Try
             If (e.Cancelled = True) Then

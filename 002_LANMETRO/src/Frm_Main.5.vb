@@ -627,11 +627,11 @@ Partial Public Class Frm_Main
         End Try
     End Sub
 
-    Private Sub Tab_Main_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Tab_Main_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Tab_Main.SelectedIndexChanged
         Mdl_Common.ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo.Int_GetFileStyle = CType(sender, TabControl).SelectedIndex
     End Sub
 
-    Private Sub FileToolStripMenuItem_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub FileToolStripMenuItem_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs) Handles FileToolStripMenuItem.DropDownOpened
         Dim CliantInfo As CYRIBEXPgSystemCliantInfo = Mdl_Common.ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
         ' bEnabled(2) has three elements, 0 to 2, so Int_GetFileStyle must stay in that range or
         ' the index throws. Only elements 0 and 1 are applied to menus.
@@ -663,7 +663,7 @@ Partial Public Class Frm_Main
         TSMI_Research_TwoFolder.Enabled = bEnabled(1)
     End Sub
 
-    Private Sub TSMI_Investigation_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TSMI_Investigation_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Investigation.DropDownOpening
         Dim CliantInfo As CYRIBEXPgSystemCliantInfo = Mdl_Common.ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
         Dim ChkState(2) As CheckState
 
@@ -681,7 +681,7 @@ Partial Public Class Frm_Main
         Tab_Main.SelectedIndex = CliantInfo.Int_GetFileStyle
     End Sub
 
-    Private Sub TSMI_File_Folder_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TSMI_File_Folder_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Investigation_File.Click, TSMI_Investigation_TwoFolder.Click
         If sender.Equals(TSMI_Investigation_File) Then
             Tab_Main.SelectedIndex = 0
         ElseIf sender.Equals(TSMI_Investigation_TwoFolder) Then
@@ -689,7 +689,7 @@ Partial Public Class Frm_Main
         End If
     End Sub
 
-    Private Sub TSMI_Research_TwoFolder_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TSMI_Research_TwoFolder_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_TwoFolder.DropDownOpened
         TSMI_Research_TwoFolder_SubFolder.Checked = Chk_SubFolder2.Checked
         NotCheckExcelEqualFile_ToolStripMenuItem.Checked = Chk_NotCheckExcelEqualFile.Checked
     End Sub
@@ -710,7 +710,7 @@ Partial Public Class Frm_Main
         Chk_Resutl_TimeFolder.Checked = Not Chk_Resutl_TimeFolder.Checked
     End Sub
 
-    Private Sub TSMI_Research_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File2_Open.DropDownOpened, TSMI_Result_Folder.DropDownOpened
+    Private Sub TSMI_Research_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File1.DropDownOpened, TSMI_Research_File_File2.DropDownOpened, TSMI_Research_TwoFolder_Folder1.DropDownOpened, TSMI_Research_TwoFolder_Folder2.DropDownOpened, TSMI_Result_Folder.DropDownOpened
         If sender.Equals(TSMI_Research_File_File1) Then
             ' Each Open item is enabled the same way as its button. Cls_TextInfo index 0 is folder
             ' one, 1 folder two, 2 file one, 3 file two and 4 the result folder.
@@ -726,7 +726,7 @@ Partial Public Class Frm_Main
         End If
     End Sub
 
-    Private Sub TSMI_Research_Open_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File2_Open.Click, TSMI_Research_TwoFolder_Folder1_Open.Click, TSMI_Research_TwoFolder_Folder2_Open.Click, TSMI_Result_Folder_Open.Click
+    Private Sub TSMI_Research_Open_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File1_Open.Click, TSMI_Research_File_File2_Open.Click, TSMI_Research_TwoFolder_Folder1_Open.Click, TSMI_Research_TwoFolder_Folder2_Open.Click, TSMI_Result_Folder_Open.Click
         Dim Btn As Button = Nothing
 
         If sender.Equals(TSMI_Research_File_File1_Open) Then
@@ -748,7 +748,7 @@ Partial Public Class Frm_Main
         End If
     End Sub
 
-    Private Sub TSMI_Research_Reference_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File2_Reference.Click, TSMI_Research_TwoFolder_Folder1_Reference.Click, TSMI_Research_TwoFolder_Folder2_Reference.Click, TSMI_Result_Folder_Reference.Click
+    Private Sub TSMI_Research_Reference_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TSMI_Research_File_File1_Reference.Click, TSMI_Research_File_File2_Reference.Click, TSMI_Research_TwoFolder_Folder1_Reference.Click, TSMI_Research_TwoFolder_Folder2_Reference.Click, TSMI_Result_Folder_Reference.Click
         Dim Btn As Button = Nothing
 
         If sender.Equals(TSMI_Research_File_File1_Reference) Then
@@ -810,11 +810,11 @@ Partial Public Class Frm_Main
         End Try
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
-    Private Sub ToolsToolStripMenuItem_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ToolsToolStripMenuItem_DropDownOpened(ByVal sender As Object, ByVal e As EventArgs) Handles ToolsToolStripMenuItem.DropDownOpened
         Try
             ' Options stay disabled while the same condition that turns the run item into a stop
             ' item holds.
@@ -828,7 +828,7 @@ Partial Public Class Frm_Main
         End Try
     End Sub
 
-    Private Sub OptionsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OptionsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OptionsToolStripMenuItem.Click
         Using dlg As New Dialog_Option
             dlg.CallSStyle = Dialog_Option.CallSourceStyle.Style_Main
             dlg.ShowDialog()

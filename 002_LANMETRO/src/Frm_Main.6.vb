@@ -80,6 +80,7 @@ Partial Public Class Frm_Main
         Friend Str_PictureFolder As String
     End Class
 
+#If False Then
     Public Class OSID_Info
         Public sFolderPath As String = ""
         Public bCheckSubFolder As Boolean = False
@@ -88,6 +89,7 @@ Partial Public Class Frm_Main
         Public bBitwiseNot As Boolean = True
         Public bStop As Boolean = False
     End Class
+#End If
 
     Public Enum CYRIBEX_TextBoxInfo_Kind
         Folder2_1 = 0

@@ -93,7 +93,7 @@ Partial Public Class Frm_ViewResult
                                 ' that slot.
                                 For j = 0 To 1
 
-                                    If Me.zenvavex_Us_ListItem_Refresh.Item(j) = Zenvavex_Us_ListItem_IMG.Item(j) Then
+                                    If Me.zenvavex_Us_ListItem_Refresh.PicturePath(j) = Zenvavex_Us_ListItem_IMG.PicturePath(j) Then
                                         If Zenvavex_Us_ListItem_IMG.PicBox(j).Image Is Nothing Then
                                             If Me.zenvavex_Us_ListItem_Refresh.PicBox(j).Image IsNot Nothing Then
                                                 ' Clone gives each list item its own Image, so

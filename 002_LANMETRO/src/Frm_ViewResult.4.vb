@@ -43,7 +43,7 @@ Partial Public Class Frm_ViewResult
                 Try
                     Dim csvSInfo As CSV_SOURCE_INFO
                     Dim icnt As Integer = P_ListAll.VerticalScroll.Value
-                    If SvalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_NOT_PACK Then
+                    If SvalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                         'パックしない場合
                         '再配置
                         Dim Int_ItemHeight As Integer = 0
@@ -348,7 +348,7 @@ Partial Public Class Frm_ViewResult
                         ' Int_Top down by its height.
                         AddOneListItem_Arg_Inst.Int_Top = 1
 
-                        If svalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_NOT_PACK Then
+                        If svalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                             'パックしない
 
                             Dim i As Integer
@@ -392,7 +392,7 @@ Partial Public Class Frm_ViewResult
 
             'リスト番号
             'リスト全体
-            If svalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_NOT_PACK Then
+            If svalCliantInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                 'パックしない
                 Lbl_DataCount.Text = "0 / " & List_Csv.Count.ToString
             Else

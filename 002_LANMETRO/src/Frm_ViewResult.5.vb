@@ -370,7 +370,7 @@ Partial Public Class Frm_ViewResult
 
             If intTameVal >= 0 Then
 
-                If CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_SLIDE Then
+                If CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                     Dim intPageMaxNo As Integer = 0
 
                     If intTameVal = 0 Then
@@ -442,7 +442,7 @@ Partial Public Class Frm_ViewResult
                     Dim tmp As Zenvavex_Cmb_Item = Nothing
                     For i As Integer = 0 To intTameVal
 
-                        If List_Csv(i).bVisible OrElse CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_SLIDE Then
+                        If List_Csv(i).bVisible OrElse CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                             If tmp Is Nothing Then
                                 tmp = New Zenvavex_Cmb_Item()
                             End If
@@ -666,7 +666,7 @@ Partial Public Class Frm_ViewResult
 
             Dim i As Integer
             Dim info As CSV_SOURCE_INFO = ucListItem.Tag
-            If CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_SLIDE Then
+            If CsOKClientAppInfo.Int_ExclusionStyle = ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE Then
                 ' Slide style shows the position in the whole sorted list, hidden entries
                 ' included. Pack style counts among visible entries: the 3rd item on the second
                 ' page with 50 per page is 53 of IntCls_ListCsvVisibleCount.

@@ -582,6 +582,31 @@ Module Mdl_LowLevelFunction
     End Function
 
 
+    ''' <summary>
+    ''' Int32 配列の IntVal_Offset 番目から最後までをバイト配列にする（このマシンのバイト順）
+    ''' </summary>
+    Public Function ConvertBytes(ByVal Int32Val_Data() As Int32, ByVal IntVal_Offset As Int32) As Byte()
+        Dim ByteRet_Data((Int32Val_Data.Length - IntVal_Offset) * 4 - 1) As Byte
+        Buffer.BlockCopy(Int32Val_Data, IntVal_Offset * 4, ByteRet_Data, 0, ByteRet_Data.Length)
+        Return ByteRet_Data
+    End Function
+
+    ''' <summary>
+    ''' Int64 配列の IntVal_Offset 番目から最後までをバイト配列にする（このマシンのバイト順）
+    ''' </summary>
+    Public Function ConvertBytes(ByVal Int64Val_Data() As Int64, ByVal IntVal_Offset As Int32) As Byte()
+        Dim ByteRet_Data((Int64Val_Data.Length - IntVal_Offset) * 8 - 1) As Byte
+        Buffer.BlockCopy(Int64Val_Data, IntVal_Offset * 8, ByteRet_Data, 0, ByteRet_Data.Length)
+        Return ByteRet_Data
+    End Function
+
+    ''' <summary>
+    ''' Int32 の値をバイト配列の IntVal_Offset の位置に書き込む（このマシンのバイト順）
+    ''' </summary>
+    Public Sub SetInt32DataToByteBuff(ByVal Int32Val_Data As Int32, ByRef ByteRef_Buff() As Byte, ByVal IntVal_Offset As Int32)
+        Buffer.BlockCopy(ConvertBytes(Int32Val_Data), 0, ByteRef_Buff, IntVal_Offset, 4)
+    End Sub
+
     Public Function ConvertBytes(ByVal Int32Val_Data As Int32) As Byte()
 
         ConvertBytes = Nothing
@@ -688,6 +713,16 @@ Module Mdl_LowLevelFunction
 
     End Function
 
+    ''' <summary>
+    ''' バイト配列を Int16 配列にする（IntVal_Style 0=先頭から、1=IntVal_Offset から。このマシンのバイト順）
+    ''' </summary>
+    Public Function ConvertInt16s(ByVal ByteVal_Data() As Byte, ByVal IntVal_Style As Int32, ByVal IntVal_Offset As Int32) As Int16()
+        Dim IntLoc_Start As Int32 = If(IntVal_Style = 1, IntVal_Offset, 0)
+        Dim IntRet_Data((ByteVal_Data.Length - IntLoc_Start) \ 2 - 1) As Int16
+        Buffer.BlockCopy(ByteVal_Data, IntLoc_Start, IntRet_Data, 0, IntRet_Data.Length * 2)
+        Return IntRet_Data
+    End Function
+
     Public Function ConvertInt16(ByVal StrVal_Data As String) As Int16
 
         ConvertInt16 = 0
@@ -746,6 +781,16 @@ Module Mdl_LowLevelFunction
 
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' バイト配列を Int32 配列にする（IntVal_Style 0=先頭から、1=IntVal_Offset から。このマシンのバイト順）
+    ''' </summary>
+    Public Function ConvertInt32s(ByVal ByteVal_Data() As Byte, ByVal IntVal_Style As Int32, ByVal IntVal_Offset As Int32) As Int32()
+        Dim IntLoc_Start As Int32 = If(IntVal_Style = 1, IntVal_Offset, 0)
+        Dim IntRet_Data((ByteVal_Data.Length - IntLoc_Start) \ 4 - 1) As Int32
+        Buffer.BlockCopy(ByteVal_Data, IntLoc_Start, IntRet_Data, 0, IntRet_Data.Length * 4)
+        Return IntRet_Data
     End Function
 
     Public Function ConvertInt32(ByVal StrVal_Data As String) As Int32
@@ -808,6 +853,16 @@ Module Mdl_LowLevelFunction
 
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' バイト配列を Int64 配列にする（IntVal_Style 0=先頭から、1=IntVal_Offset から。このマシンのバイト順）
+    ''' </summary>
+    Public Function ConvertInt64s(ByVal ByteVal_Data() As Byte, ByVal IntVal_Style As Int32, ByVal IntVal_Offset As Int32) As Int64()
+        Dim IntLoc_Start As Int32 = If(IntVal_Style = 1, IntVal_Offset, 0)
+        Dim IntRet_Data((ByteVal_Data.Length - IntLoc_Start) \ 8 - 1) As Int64
+        Buffer.BlockCopy(ByteVal_Data, IntLoc_Start, IntRet_Data, 0, IntRet_Data.Length * 8)
+        Return IntRet_Data
     End Function
 
     Public Function ConvertInt64(ByVal Val_Data As Object) As Int64

@@ -6,7 +6,9 @@ Partial Module Mdl_ProgramRegKeyCheck
 
     'Checkサム計算対象の開始位置.
 
+#If False Then
     Private Const FILE_ATTRIBUTE_SPARSE_FILE As Integer = &H200
+#End If
 
 #End Region
 

@@ -6,7 +6,9 @@ Imports System.Runtime.InteropServices
 #Disable Warning IDE1006 ' 命名スタイル
 Partial Module Mdl_ProgramRegKeyCheck
 
+#If False Then
     Private Const FILE_ATTRIBUTE_DIRECTORY As Integer = &H10
+#End If
 
     '''<summary>
     '''Fnc_IniRegKeyCheckDummy02:Iniファイルのレジストリキー確認メソッ

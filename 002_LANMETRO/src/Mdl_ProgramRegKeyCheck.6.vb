@@ -5,6 +5,7 @@ Imports System.IO
 Partial Module Mdl_ProgramRegKeyCheck
 
     Private Const CstIntMdl_IniOneRegKeySize As Integer = 60
+#If False Then
     ''' <summary>
     ''' Size of the area that is XOR-coded in each block, offsets 0 to 259. The plain code table is
     ''' stored right after it, starting at this offset.
@@ -21,6 +22,7 @@ Partial Module Mdl_ProgramRegKeyCheck
     Private Const FILE_ATTRIBUTE_DIRECTORY As Integer = &H10
     'ディレクトリ (マスクで確認する場合は 同時にFILE_ATTRIBUTE_DIRECTORYも確認したほうがよい)
     Private Const FILE_ATTRIBUTE_REPARSE_POINT As Integer = &H400
+#End If
     '再解析ポイントを持つ (リンク フォルダ関連)
 
     'チェック用  ※不具合でこのような対応

@@ -7,10 +7,12 @@ Imports System.Runtime.InteropServices
 
 Partial Module Mdl_ProgramRegKeyCheck
 
+#If False Then
     ''' <summary>
     ''' This is the Win32 directory bit in file attribute flags.
     ''' </summary>
     Private Const FILE_ATTRIBUTE_DIRECTORY As Integer = &H10
+#End If
 
 #Region "構造体の定義"
     ''' <summary>

@@ -159,6 +159,7 @@ Partial Module Mdl_ProgramRegKeyCheck
 
 #End Region
 
+#If False Then
     ''' <summary>
     ''' This is a value type, so assigning it copies all three fields.
     ''' </summary>
@@ -167,6 +168,7 @@ Partial Module Mdl_ProgramRegKeyCheck
         Public Int_Size As Integer             'フォントポイント
         Public Int_Angle As Integer            '回転角度
     End Structure
+#End If
 
     ''' <summary>
     ''' Stays Nothing until it is sized with ReDim.

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Collections
 Imports System.Runtime.InteropServices
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
 
 #Region "定数,変数,構造体 "
 
@@ -10,6 +10,7 @@ Partial Public Class NSDFile
     '************************************************************************
 
     '＜オプションパラメータ 一覧取得する/しない,名称、値、設定区分(8)>
+#If False Then
     Public BlnCls_GetFileList_SelectFileSize As Boolean                 '詳細取得(ファイルサイズ) [False:全てのファイルサイズ True:指定による]
     Public IntCls_GetFileList_SelectFileSize_Style As Integer           '抽出区分(ファイルサイズ) [1:指定ファイルサイズ以下　2:指定ファイルサイズ未満	3:指定ファイルサイズより大きいもの　　4:指定ファイルサイズ以上] 
     Public IntCls_GetFileList_SelectFileSize_Size As Integer            '詳細取得(ファイルサイズ)指定ファイルサイズ(単位　１Ｋ)
@@ -27,10 +28,10 @@ Partial Public Class NSDFile
     '　機能： 関数追加変数
     '---------------------------------------------------------------------------------
     '　GetFileListの実行区分
-    Private IntCls_GetFileListRun As NSD_File_Run_Style           '実行状態区分   0:一覧取得中でない  1:一覧取得中
+    Private IntCls_GetFileListRun As CYRIBEX_File_Run_Style           '実行状態区分   0:一覧取得中でない  1:一覧取得中
     '　ソート関連パラメータ
-    Private IntCls_GetFileList_SortStyle As NSD_FileList_Sort_Style         'ソートの有無と有る場合の区分
-    Private IntCls_GetFileList_SortType As NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_STYLE
+    Private IntCls_GetFileList_SortStyle As CYRIBEX_FileList_Sort_Style         'ソートの有無と有る場合の区分
+    Private IntCls_GetFileList_SortType As CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_STYLE
     Private BlnCls_StopGetFileList As Boolean                       '一覧取得中止指示  true:停止 False:未指示状態
 
     '=================================================================================
@@ -45,6 +46,7 @@ Partial Public Class NSDFile
 
     Public Cls_FolderInfo As ArrayList
     Public Cls_SFolderInfo As SortedList
+#End If
 
 #End Region
 #Region "WindowsAPI"
@@ -121,7 +123,7 @@ Partial Public Class NSDFile
         GetFileList = False
         ' Set before Try so Finally can restore NotRunning on failure. The stop flag is cleared so
         ' an earlier stop request cannot cancel this run.
-        IntCls_GetFileListRun = NSD_File_Run_Style.Running
+        IntCls_GetFileListRun = CYRIBEX_File_Run_Style.Running
         BlnCls_StopGetFileList = False
         Dim BlnLoc_BeginInvoke As Boolean = False
         Try
@@ -133,7 +135,7 @@ Partial Public Class NSDFile
                 If Not String.IsNullOrEmpty(StrLoc_SearchPattern) Then
                     ' Empty pieces are skipped. With separator ";", the pattern "*.txt;;*.csv"
                     ' yields two patterns.
-                    Dim StrArLoc_Split As String() = StrLoc_SearchPattern.Split(StrCls_SearchPatterndelimiter, StringSplitOptions.None)
+                    Dim StrArLoc_Split As String() = StrLoc_SearchPattern.Split({StrCls_SearchPatterndelimiter}, StringSplitOptions.None)
                     Dim StrArLoc_Pattern As String() = Nothing
                     Dim IntLoc_Count As Integer = 0
                     For Each StrLoc_OnePattern As String In StrArLoc_Split
@@ -166,13 +168,13 @@ Partial Public Class NSDFile
                 Select Case IntCls_GetFileList_SortStyle
                     ' Existing lists are cleared and reused, so a caller holding a reference sees
                     ' its contents emptied.
-                    Case NSD_FileList_Sort_Style.UnKnown, NSD_FileList_Sort_Style.LastSort
+                    Case CYRIBEX_FileList_Sort_Style.UnKnown, CYRIBEX_FileList_Sort_Style.LastSort
                         If Cls_FileInfo IsNot Nothing Then
                             Cls_FileInfo.Clear()
                         Else
                             Cls_FileInfo = New ArrayList
                         End If
-                    Case NSD_FileList_Sort_Style.SortOn
+                    Case CYRIBEX_FileList_Sort_Style.SortOn
                         ' A reused SortedList keeps the comparer it was built with. A new sort
                         ' type takes effect only after Dispose_GetFileList_Collections sets it to
                         ' Nothing.
@@ -180,23 +182,23 @@ Partial Public Class NSDFile
                             Cls_SFileInfo.Clear()
                         Else
                             Select Case IntCls_GetFileList_SortType
-                                Case NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_STYLE.FullPathName
-                                    Dim ClsLoc_FullPathNameComparer As New NSD_FILE_SEARCH_DATA_INFO_FullPathName
+                                Case CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
+                                    Dim ClsLoc_FullPathNameComparer As New CYRIBEX_FILE_SEARCH_DATA_INFO_FullPathName
                                     Cls_SFileInfo = New SortedList(ClsLoc_FullPathNameComparer)
-                                Case NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_STYLE.FileSize
-                                    Dim ClsLoc_FileSizeComparer As New NSD_FILE_SEARCH_DATA_INFO_FileSize
+                                Case CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_STYLE.FileSize
+                                    Dim ClsLoc_FileSizeComparer As New CYRIBEX_FILE_SEARCH_DATA_INFO_FileSize
                                     Cls_SFileInfo = New SortedList(ClsLoc_FileSizeComparer)
                                 Case Else
-                                    Dim ClsLoc_Comparer As New NSD_FILE_SEARCH_DATA_INFO
-                                    Dim EnumArLoc_SortType As NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_TYPE() = Nothing
+                                    Dim ClsLoc_Comparer As New CYRIBEX_FILE_SEARCH_DATA_INFO
+                                    Dim EnumArLoc_SortType As CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_TYPE() = Nothing
                                     Select Case IntCls_GetFileList_SortType
-                                        Case NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_STYLE.FileName
+                                        Case CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName
                                             ReDim EnumArLoc_SortType(0)
-                                            EnumArLoc_SortType(0) = NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_TYPE.ASC
-                                        Case NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
+                                            EnumArLoc_SortType(0) = CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_TYPE.ASC
+                                        Case CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
                                             ReDim EnumArLoc_SortType(1)
-                                            EnumArLoc_SortType(0) = NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_TYPE.ASC
-                                            EnumArLoc_SortType(1) = NSD_FILE_SEARCH_DATA_INFO.NSD_FILE_SEARCH_SORT_TYPE.ASC
+                                            EnumArLoc_SortType(0) = CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_TYPE.ASC
+                                            EnumArLoc_SortType(1) = CYRIBEX_FILE_SEARCH_DATA_INFO.CYRIBEX_FILE_SEARCH_SORT_TYPE.ASC
                                     End Select
                                     ' For sort types other than FileName and FileName_FileSize,
                                     ' Nothing is passed here.
@@ -209,17 +211,17 @@ Partial Public Class NSDFile
 
                 'フォルダ一覧の格納先を準備
                 Select Case IntCls_GetFileList_SortStyle
-                    Case NSD_FileList_Sort_Style.UnKnown, NSD_FileList_Sort_Style.LastSort
+                    Case CYRIBEX_FileList_Sort_Style.UnKnown, CYRIBEX_FileList_Sort_Style.LastSort
                         If Cls_FolderInfo IsNot Nothing Then
                             Cls_FolderInfo.Clear()
                         Else
                             Cls_FolderInfo = New ArrayList
                         End If
-                    Case NSD_FileList_Sort_Style.SortOn
+                    Case CYRIBEX_FileList_Sort_Style.SortOn
                         If Cls_SFolderInfo IsNot Nothing Then
                             Cls_SFolderInfo.Clear()
                         Else
-                            Dim ClsLoc_FolderComparer As New NSD_FOLDER_SEARCH_DATA_INFO
+                            Dim ClsLoc_FolderComparer As New CYRIBEX_FOLDER_SEARCH_DATA_INFO
                             Cls_SFolderInfo = New SortedList(ClsLoc_FolderComparer)
                         End If
                 End Select
@@ -258,7 +260,7 @@ Partial Public Class NSDFile
                     ' no per-file handler and no SortOn storage.
                     If .Int_Attributes = 0 AndAlso .Int_NotAttributes = 0 AndAlso .Int_SearchPatternStyle <> 2 AndAlso IntCls_Instance_Event_GetFileListOneAdd Is Nothing Then
                         Select Case IntCls_GetFileList_SortStyle
-                            Case NSD_FileList_Sort_Style.UnKnown, NSD_FileList_Sort_Style.LastSort
+                            Case CYRIBEX_FileList_Sort_Style.UnKnown, CYRIBEX_FileList_Sort_Style.LastSort
                                 .Bln_AddRange = True
                         End Select
                     End If
@@ -295,7 +297,7 @@ Partial Public Class NSDFile
                 Else
                     GetFileList_Dispose(-1)
                 End If
-                IntCls_GetFileListRun = NSD_File_Run_Style.NotRunning
+                IntCls_GetFileListRun = CYRIBEX_File_Run_Style.NotRunning
             End If
         End Try
     End Function

@@ -1,4 +1,4 @@
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
 #Region "定数,変数,構造体 "
 
 #End Region

@@ -1,5 +1,5 @@
 Imports System.IO
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
 
 #Region "ユーティリティメソッド "
     ''' <summary>
@@ -50,6 +50,20 @@ Partial Public Class NSDFile
     End Function
 
     ''' <summary>
+    ''' 同じファイルを指すパスが同じ文字列になるよう、フルパスにしてショートカットをリンク先にしたパス名を返す
+    ''' </summary>
+    ''' <param name="StrVal_Path">対象のパス名</param>
+    ''' <returns>元のパス名（エラー時は引数のまま）</returns>
+    Public Function ChangeOriginalName(ByVal StrVal_Path As String) As String
+        ChangeOriginalName = StrVal_Path
+        Try
+            ChangeOriginalName = GetTargetPath(Path.GetFullPath(StrVal_Path))
+        Catch ex As Exception
+
+        End Try
+    End Function
+
+    ''' <summary>
     ''' リンクされているパス名を返す
     ''' </summary>
     ''' <param name="StrVal_FilePath">対象のパス名</param>
@@ -66,7 +80,7 @@ Partial Public Class NSDFile
                 Select Case FLoc_FileInfo.Extension.ToUpper
                     ' FileInfo.Extension includes the dot, so ".LNK" is the case that matches.
                     Case ".LNK", "LNK"
-                        Using LnkLoc_ShortCut As New NSDShortCut
+                        Using LnkLoc_ShortCut As New CYRIBEXShortCut
                             LnkLoc_ShortCut.File = FLoc_FileInfo.FullName
                             GetTargetPath = LnkLoc_ShortCut.TargetFullPath
                         End Using
@@ -131,7 +145,7 @@ Partial Public Class NSDFile
                 SetInt32DataToByteBuff(IntLoc_Low, BinLoc_Int64_8byte, 0)
 
                 SetInt32DataToByteBuff(IntLoc_WK, BinLoc_Int64_8byte, 4)
-                GetCompressedFileSize = SetByte8ToInt64(BinLoc_Int64_8byte)
+                GetCompressedFileSize = ConvertInt64(BinLoc_Int64_8byte)
             Catch ex As Exception
 
             End Try

@@ -2,10 +2,11 @@ Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
 Imports CsOSIDLibrary
-Partial Public Class NSDFile
-    Partial Public Class NSDCopyFolder
+Partial Public Class CYRIBEXFile
+    Partial Public Class CYRIBEXCopyFolder
+#If False Then
         '作成方法指定
-        Private IntCls_CreateFolderStyle As NSD_CREATE_FOLDER_STYLE
+        Private IntCls_CreateFolderStyle As CYRIBEX_CREATE_FOLDER_STYLE
         'ファイルコピー上書き
         Private BlnCls_OverWrite As Boolean
         '読み取り専用ファイル対応
@@ -19,13 +20,13 @@ Partial Public Class NSDFile
         '停止
         Private BlnCls_StopCopyFolder As Boolean
         'フォルダーコピー
-        Private Cls_File As NSDFile
+        Private Cls_File As CYRIBEXFile
         'ファイルフォルダーリスト取得用
-        Private Cls_FileAndFolder_GetList As NSDFile
+        Private Cls_FileAndFolder_GetList As CYRIBEXFile
         'ファイルフォルダーリスト件数取得用
-        Private Cls_FileAndFolder_GetListFolderCount As NSDFile
+        Private Cls_FileAndFolder_GetListFolderCount As CYRIBEXFile
         '非同期での表示制御用
-        Private Cls_DispControl As NSD_Asynchronization_DispControl
+        Private Cls_DispControl As CYRIBEX_Asynchronization_DispControl
         'コピー元のルートパスをコピー先のルートに置換えた時の開始位置
         Private IntCls_CopyFolder_Source_RootFolderLength As Integer
         'コピー先のルートフォルダー
@@ -49,7 +50,7 @@ Partial Public Class NSDFile
         ''' <summary>
         ''' 終了スタイル
         ''' </summary>
-        Public IntCls_CopyFolder_EndStyle As NSDCopyFile.NSDFileCopy_EndStyle
+        Public IntCls_CopyFolder_EndStyle As CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle
         ''' <summary>
         ''' 処理ファイル数
         ''' </summary>
@@ -74,9 +75,9 @@ Partial Public Class NSDFile
         '追加イベント 
         Private IntCls_Instance_Event_CopyFolderOneAdd As CopyFolderEventHandler
         'ファイルのデータを書き込んだ時に発生する
-        Private IntCls_Instance_Event_CopyFolder_FileDataWrite As NSDCopyFile.FileCopyEventHandler
+        Private IntCls_Instance_Event_CopyFolder_FileDataWrite As CYRIBEXCopyFile.FileCopyEventHandler
         'ファイルコピーが終了した時に発生する
-        Private IntCls_Instance_Event_CopyFolder_FileCopyEnd As NSDCopyFile.FileCopyEventHandler
+        Private IntCls_Instance_Event_CopyFolder_FileCopyEnd As CYRIBEXCopyFile.FileCopyEventHandler
         '１フォルダーのコピーが終了した時に発生する
         Private IntCls_Instance_Event_CopyFolderOneFolderEnd As CopyFolderEventHandler
         'フォルダーコピーが終了した時に発生する
@@ -86,6 +87,7 @@ Partial Public Class NSDFile
         ''' コピー後に比較する
         ''' </summary>
         Public Property CopyCompare As Boolean
+#End If
 
         ''' <summary>
         ''' 表示コントロール初期設定
@@ -93,27 +95,27 @@ Partial Public Class NSDFile
         ''' <param name="Val_Control"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function SetControl_Init(ByVal Val_Control As NSD_Asynchronization_DispControl) As Boolean
+        Public Function SetControl_Init(ByVal Val_Control As CYRIBEX_Asynchronization_DispControl) As Boolean
             Dim BlnRes As Boolean = False
             Try
                 ' Nothing is shown unless a display control with at least one entry has been set.
                 ' The file-copy display is initialised through a temporary instance.
                 If Cls_DispControl Is Nothing = False AndAlso Cls_DispControl.Control Is Nothing = False AndAlso Cls_DispControl.Control.Count > 0 Then
-                    Dim Cls_One As NSD_CopyFolderInfo
+                    Dim Cls_One As CYRIBEX_CopyFolderInfo
                     Dim Ary_Control As ArrayList
-                    Using Cls_Copy As New NSDCopyFile
+                    Using Cls_Copy As New CYRIBEXCopyFile
                         Cls_Copy.SetControl_Init(Cls_DispControl)
                     End Using
                     ' A new info object holds the default values used for the reset.
-                    Cls_One = New NSD_CopyFolderInfo
+                    Cls_One = New CYRIBEX_CopyFolderInfo
                     Ary_Control = Cls_DispControl.Control
                     ' The reset is marshalled to the form's thread through Invoke. It runs once,
                     ' on the first Label or TextBox entry that has a control, and then the loop
                     ' exits.
                     For IntLoop As Integer = 0 To Ary_Control.Count - 1
-                        Dim Cls_Disp As NSD_DispControl = CType(Ary_Control(IntLoop), NSD_DispControl)
+                        Dim Cls_Disp As CYRIBEX_DispControl = CType(Ary_Control(IntLoop), CYRIBEX_DispControl)
                         Select Case Cls_Disp.Int_ControlKind
-                            Case NSD_DispControl_ControlKind.Label, NSD_DispControl_ControlKind.TextBox
+                            Case CYRIBEX_DispControl_ControlKind.Label, CYRIBEX_DispControl_ControlKind.TextBox
                                 If Cls_Disp.Obj_Control Is Nothing = False Then
                                     '表示を初期化
                                     CType(CType(Cls_Disp.Obj_Control, Control).Parent.FindForm(), Control).Invoke(New SetControlCopyFolderHandler(AddressOf SetControlInit_CopyFolder_Sub), New Object() {Cls_One})
@@ -131,6 +133,7 @@ Partial Public Class NSDFile
             Return (BlnRes)
         End Function
 
+#If False Then
         ''' <summary>
         ''' ファイル追加時に発生する
         ''' </summary>
@@ -138,11 +141,11 @@ Partial Public Class NSDFile
         ''' <summary>
         '''  ファイルのデータを書き込んだ時に発生する
         ''' </summary>
-        Public Event Event_CopyFolder_FileDataWrite As NSDCopyFile.FileCopyEventHandler
+        Public Event Event_CopyFolder_FileDataWrite As CYRIBEXCopyFile.FileCopyEventHandler
         ''' <summary>
         '''  ファイルコピーが終了した時に発生する
         ''' </summary>
-        Public Event Event_CopyFolder_FileCopyEnd As NSDCopyFile.FileCopyEventHandler
+        Public Event Event_CopyFolder_FileCopyEnd As CYRIBEXCopyFile.FileCopyEventHandler
         ''' <summary>
         ''' １フォルダーのコピーが終了した時に発生する
         ''' </summary>
@@ -151,6 +154,7 @@ Partial Public Class NSDFile
         ''' フォルダーコピーが終了した時に発生する
         ''' </summary>
         Public Event Event_CopyFolderEnd As CopyFolderEventHandler
+#End If
 
 #Region "単一イベントハンドラの追加・削除"
         ''' <summary>
@@ -168,7 +172,7 @@ Partial Public Class NSDFile
             Catch ex As Exception
             End Try
         End Sub
-        Private Sub AddHandler_Event_CopyFolder_FileDataWrite(ByVal Ev As NSDCopyFile.FileCopyEventHandler)
+        Private Sub AddHandler_Event_CopyFolder_FileDataWrite(ByVal Ev As CYRIBEXCopyFile.FileCopyEventHandler)
             Try
                 If Ev Is Nothing = False Then
                     'イベントをインスタンス変数に代入
@@ -179,7 +183,7 @@ Partial Public Class NSDFile
             Catch ex As Exception
             End Try
         End Sub
-        Private Sub AddHandler_Event_CopyFolder_FileCopyEnd(ByVal Ev As NSDCopyFile.FileCopyEventHandler)
+        Private Sub AddHandler_Event_CopyFolder_FileCopyEnd(ByVal Ev As CYRIBEXCopyFile.FileCopyEventHandler)
             Try
                 If Ev Is Nothing = False Then
                     'イベントをインスタンス変数に代入
@@ -275,7 +279,7 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Private Sub CopyFolder_OneFileCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs)
+        Private Sub CopyFolder_OneFileCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs)
             Try
 
                 ' Once stopped, later files are not copied; the stop is passed back to the lister
@@ -303,14 +307,14 @@ Partial Public Class NSDFile
                     ' destination root followed by "\a\b.txt".
                     StrVal_RelationalPath = Cls_File_FileInfo.FullName.Substring(IntCls_CopyFolder_Source_RootFolderLength)
                     StrVal_OneDestinationFile = StrCls_CopyFolder_Destination_RootFolder & StrVal_RelationalPath
-                    Dim Ev As NSDCopyFolderEventArgs
-                    Ev = New NSDCopyFolderEventArgs(Cls_File_FileInfo.FullName, StrVal_OneDestinationFile, NSDCopyFile.NSDFileCopy_EndStyle.NoErr)
+                    Dim Ev As CYRIBEXCopyFolderEventArgs
+                    Ev = New CYRIBEXCopyFolderEventArgs(Cls_File_FileInfo.FullName, StrVal_OneDestinationFile, CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr)
                     'ファイル追加イベント発生(コピーするかスキップするか)
                     RaiseEvent Event_CopyFolderOneAdd(Me, Ev)
                     '#22 スキップ追加を
                     If Ev.SkipFile Then
                         IntCls_SkipFileCount = IntCls_SkipFileCount + 1
-                        SetControl_CopyFolder(New NSD_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
+                        SetControl_CopyFolder(New CYRIBEX_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
                               .Int_SkipFileCount = IntCls_SkipFileCount,
                               .Int_CopyErrFileCount = IntCls_CopyErrFileCount, .Int_AllFileCount = IntCls_AllFileCount})
                     '停止ならファイル取得とフォルダー件数取得を停止
@@ -319,11 +323,11 @@ Partial Public Class NSDFile
                         IntCls_CopyFolder_CopyFileCounter = IntCls_CopyFolder_CopyFileCounter + 1
                         ' The counter has already been raised before the copy starts, so a fast
                         ' end callback cannot take it below zero.
-                        Dim Cls_OneCopy As NSDCopyFile
-                        Cls_OneCopy = New NSDCopyFile
+                        Dim Cls_OneCopy As CYRIBEXCopyFile
+                        Cls_OneCopy = New CYRIBEXCopyFile
                         ' File dates and attributes are copied only for the CreateFileFolder
                         ' style.
-                        If IntCls_CreateFolderStyle = NSD_CREATE_FOLDER_STYLE.CreateFileFolder Then '作成日、最終変更日、最終実行日などを元ファイルに合わせる
+                        If IntCls_CreateFolderStyle = CYRIBEX_CREATE_FOLDER_STYLE.CreateFileFolder Then '作成日、最終変更日、最終実行日などを元ファイルに合わせる
                             Cls_OneCopy.CopySourceFolderAttributes = True
                         End If
                         Cls_OneCopy.CopyDestinationOverWriteNoErr = BlnCls_OverWriteFileErrSkip
@@ -338,7 +342,7 @@ Partial Public Class NSDFile
                                 AndAlso (BlnCls_OverWrite = False OrElse BlnCls_OverWriteReadOnly = False) Then
                                 '停止指示がない場合
                                 If e.SearchStop = False Then
-                                    SetControl_CopyFolder(New NSD_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
+                                    SetControl_CopyFolder(New CYRIBEX_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
                                        .Int_SkipFileCount = IntCls_SkipFileCount,
                                        .Int_CopyErrFileCount = IntCls_CopyErrFileCount, .Int_AllFileCount = IntCls_AllFileCount})
                                 End If
@@ -366,7 +370,7 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Private Sub CopyFolder_OneAllFolderCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs)
+        Private Sub CopyFolder_OneAllFolderCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs)
             Try
                 If BlnCls_StopCopyFolder = False Then
                     With e
@@ -390,7 +394,7 @@ Partial Public Class NSDFile
                         ' Only this style creates the destination folder as each folder is
                         ' reported and copies its attributes. With any other style the event
                         ' receives the computed path, and nothing is created here.
-                        If IntCls_CreateFolderStyle = NSD_CREATE_FOLDER_STYLE.CopyFolder_NoCheck_CreateFolder Then
+                        If IntCls_CreateFolderStyle = CYRIBEX_CREATE_FOLDER_STYLE.CopyFolder_NoCheck_CreateFolder Then
                             '作成日、最終変更日、最終実行日などを元フォルダーに合わせる
                             Dim Cls_DesitinationDirInfo As New System.IO.DirectoryInfo(StrVal_OneDestinationFolder)
                             Cls_DesitinationDirInfo.Create()
@@ -401,7 +405,7 @@ Partial Public Class NSDFile
                         End If
 
                         'フォルダー１コピー終了イベント発生
-                        Dim Ev As NSDCopyFolderEventArgs = New NSDCopyFolderEventArgs(Cls_Dir.FullName, StrVal_Destination_CreateFolderName, IntCls_CopyFolder_EndStyle)
+                        Dim Ev As CYRIBEXCopyFolderEventArgs = New CYRIBEXCopyFolderEventArgs(Cls_Dir.FullName, StrVal_Destination_CreateFolderName, IntCls_CopyFolder_EndStyle)
                         RaiseEvent Event_CopyFolderOneFolderEnd(Me, Ev)
                         ' A handler can stop the whole run from the per-folder event.
                         If Ev.SearchStop Then
@@ -424,7 +428,7 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Private Sub CopyFolder_EndCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs)
+        Private Sub CopyFolder_EndCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs)
             Try
                 ' Without the list object there is nothing to wait for, so no end event is raised.
                 ' The Finally block then skips the dispose.
@@ -435,7 +439,7 @@ Partial Public Class NSDFile
                 End While
 
                 'フォルダーコピー終了イベント発生
-                Dim Ev As NSDCopyFolderEventArgs = New NSDCopyFolderEventArgs(Nothing, Nothing, IntCls_CopyFolder_EndStyle)
+                Dim Ev As CYRIBEXCopyFolderEventArgs = New CYRIBEXCopyFolderEventArgs(Nothing, Nothing, IntCls_CopyFolder_EndStyle)
                 RaiseEvent Event_CopyFolderEnd(Me, Ev)
                 Ev = Nothing
 
@@ -453,12 +457,12 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Public Sub CopyFolder_CopyFileDataWriteCallback(ByVal sender As System.Object, ByVal e As NSDCopyFile.NSDFileCopyEventArgs)
+        Public Sub CopyFolder_CopyFileDataWriteCallback(ByVal sender As System.Object, ByVal e As CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs)
             Try
                 If BlnCls_StopCopyFolder = False Then
                     With e
                         'ファイルデータを書き込んだ時に発生
-                        Dim Ev As New NSDCopyFile.NSDFileCopyEventArgs(.SourceFileSize, .CopySize, NSDCopyFile.NSDFileCopy_EndStyle.NoErr, e.CallbackObj)
+                        Dim Ev As New CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs(.SourceFileSize, .CopySize, CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr, e.CallbackObj)
                         'イベント発生
                         RaiseEvent Event_CopyFolder_FileDataWrite(Nothing, Ev)
                         '指示があったら停止
@@ -481,7 +485,7 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Public Sub CopyFolder_CopyFileEndCallback(ByVal sender As System.Object, ByVal e As NSDCopyFile.NSDFileCopyEventArgs)
+        Public Sub CopyFolder_CopyFileEndCallback(ByVal sender As System.Object, ByVal e As CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs)
             Try
                 With e
                     ' Each finished file is counted in exactly one of the skip, copy or error
@@ -490,7 +494,7 @@ Partial Public Class NSDFile
                         IntCls_SkipFileCount = IntCls_SkipFileCount + 1
                     Else
                         Select Case .EndStyle
-                            Case NSDCopyFile.NSDFileCopy_EndStyle.NoErr
+                            Case CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr
                                 'エラーでなかった場合
                                 IntCls_CopyFileCount = IntCls_CopyFileCount + 1
                             Case Else
@@ -503,7 +507,7 @@ Partial Public Class NSDFile
                     IntCls_CopyFolder_CopyFileCounter = IntCls_CopyFolder_CopyFileCounter - 1
                     If BlnCls_StopCopyFolder = False Then
                         'ファイルコピーが終了した時に発生
-                        Dim Ev As New NSDCopyFile.NSDFileCopyEventArgs(.SourceFileSize, .CopySize, NSDCopyFile.NSDFileCopy_EndStyle.NoErr, .SkipData, e.CallbackObj)
+                        Dim Ev As New CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs(.SourceFileSize, .CopySize, CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr, .SkipData, e.CallbackObj)
                         'イベント発生
                         RaiseEvent Event_CopyFolder_FileCopyEnd(Nothing, Ev)
                         '指示があったら停止
@@ -511,13 +515,13 @@ Partial Public Class NSDFile
                             '停止
                             .SearchStop = True
                             '処理終了理由設定
-                            SetEndStyle(NSDCopyFile.NSDFileCopy_EndStyle.UserStop)
+                            SetEndStyle(CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.UserStop)
                             '停止フラグON
                             BlnCls_StopCopyFolder = True
                         End If
                         Ev = Nothing
                         'エラーもしくはユーザー操作停止の場合は停止する
-                        If .EndStyle <> NSDCopyFile.NSDFileCopy_EndStyle.NoErr AndAlso BlnCls_CopyErrorSkipNoStop = False Then
+                        If .EndStyle <> CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr AndAlso BlnCls_CopyErrorSkipNoStop = False Then
                             '停止設定
                             StopSet_GetFileCallback(e)
                             '処理終了理由設定
@@ -529,7 +533,7 @@ Partial Public Class NSDFile
                     End If
                     '停止指示がない場合にのみ表示更新
                     If .SearchStop = False Then
-                        SetControl_CopyFolder(New NSD_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
+                        SetControl_CopyFolder(New CYRIBEX_CopyFolderInfo With {.Int_FileCount = IntCls_CopyFileCount,
                        .Int_SkipFileCount = IntCls_SkipFileCount,
                        .Int_CopyErrFileCount = IntCls_CopyErrFileCount, .Int_AllFileCount = IntCls_AllFileCount})
                     End If
@@ -543,8 +547,8 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Private Sub CopyFolder_FileFolderCountOneFileCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderCountEventArgs)
-            Dim Cls_One As NSD_CopyFolderInfo
+        Private Sub CopyFolder_FileFolderCountOneFileCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderCountEventArgs)
+            Dim Cls_One As CYRIBEX_CopyFolderInfo
             Try
                 If BlnCls_StopCopyFolder = False Then
                     With e
@@ -553,7 +557,7 @@ Partial Public Class NSDFile
                         ' happens at 151.
                         If IntCls_AllFileCount + 50 < .FileCount Then
                             IntCls_AllFileCount = .FileCount
-                            Cls_One = New NSD_CopyFolderInfo
+                            Cls_One = New CYRIBEX_CopyFolderInfo
                             Cls_One.Int_SetNo = 1
                             Cls_One.Int_AllFileCount = IntCls_AllFileCount
                             Cls_One.Int_FileCount = IntCls_CopyFileCount
@@ -580,8 +584,8 @@ Partial Public Class NSDFile
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         ''' <remarks></remarks>
-        Private Sub CopyFolder_FileFolderCountEndCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderCountEventArgs)
-            Dim Cls_One As NSD_CopyFolderInfo
+        Private Sub CopyFolder_FileFolderCountEndCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderCountEventArgs)
+            Dim Cls_One As CYRIBEX_CopyFolderInfo
             Try
                 If BlnCls_StopCopyFolder = False Then
                     With e
@@ -589,7 +593,7 @@ Partial Public Class NSDFile
                         ' ends on the exact number.
                         IntCls_AllFileCount = .FileCount
                         IntCls_AllFodlerCount = .FolderCount
-                        Cls_One = New NSD_CopyFolderInfo
+                        Cls_One = New CYRIBEX_CopyFolderInfo
                         Cls_One.Int_SetNo = 1
                         Cls_One.Int_AllFileCount = IntCls_AllFileCount
                         Cls_One.Int_SkipFileCount = IntCls_SkipFileCount
@@ -626,7 +630,7 @@ Partial Public Class NSDFile
                 End If
 
                 ''停止フラグON
-                SetEndStyle(NSDCopyFile.NSDFileCopy_EndStyle.UserStop)
+                SetEndStyle(CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.UserStop)
                 BlnCls_StopCopyFolder = True
             Catch ex As Exception
             End Try
@@ -636,12 +640,12 @@ Partial Public Class NSDFile
         ''' </summary>
         ''' <param name="IntVal_EndStyle">終了スタイル</param>
         ''' <remarks></remarks>
-        Private Sub SetEndStyle(ByVal IntVal_EndStyle As NSDCopyFile.NSDFileCopy_EndStyle)
+        Private Sub SetEndStyle(ByVal IntVal_EndStyle As CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle)
             Try
                 ' The first reason recorded wins; once the style is no longer NoErr, later calls
                 ' change nothing. For example, an error followed by a user stop still ends as the
                 ' error.
-                If IntCls_CopyFolder_EndStyle = NSDCopyFile.NSDFileCopy_EndStyle.NoErr Then
+                If IntCls_CopyFolder_EndStyle = CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr Then
                     IntCls_CopyFolder_EndStyle = IntVal_EndStyle
                 End If
             Catch ex As Exception

@@ -1,19 +1,21 @@
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
     Implements System.IDisposable
 
-    Partial Public Class NSDDeleteFolder
+    Partial Public Class CYRIBEXDeleteFolder
         Implements System.IDisposable
 
-        Private Cls_File As NSDFile ' ファイル処理
-        Private Cls_FileAndFolder_GetList As NSDFile ' ファイルとフォルダ一覧取得
+#If False Then
+        Private Cls_File As CYRIBEXFile ' ファイル処理
+        Private Cls_FileAndFolder_GetList As CYRIBEXFile ' ファイルとフォルダ一覧取得
         Private BlnCls_StopDeleteFolder As Boolean ' フォルダ削除中止
-        Private IntCls_EndStyle As NSDDeleteFolder_EndStyle ' 終了スタイル
+        Private IntCls_EndStyle As CYRIBEXDeleteFolder_EndStyle ' 終了スタイル
         Private BlnCls_RootDelete As Boolean ' フォルダも削除
         Private StrCls_RootFolder As String ' 一番最初のフォルダ
 
         Private IntCls_Instance_Event_DeleteFolderOneFile As DeleteFolderEventHandler
         Private IntCls_Instance_Event_DeleteFolderOneFolder As DeleteFolderEventHandler
         Private IntCls_Instance_Event_DeleteFolderEnd As DeleteFolderEventHandler
+#End If
 
         Public Event Event_DeleteFolderOneFolder As DeleteFolderEventHandler 'イベント
         Public Event Event_DeleteFolderEnd As DeleteFolderEventHandler 'イベント
@@ -85,11 +87,11 @@ Partial Public Class NSDFile
             End Try
         End Sub
 
-        Private Sub DeleteFolder_OneFileCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs) ' フォルダ削除(１ファイル)
+        Private Sub DeleteFolder_OneFileCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs) ' フォルダ削除(１ファイル)
             Try
                 If Me.BlnCls_StopDeleteFolder = False Then
-                    Dim IntTempEndStyle As NSDDeleteFolderEventArgs = New NSDDeleteFolderEventArgs(StrVal_DeleteName:=e.AddPath _
-                                                                                                   , IntVal_EndStyle:=NSDDeleteFolder_EndStyle.Running)
+                    Dim IntTempEndStyle As CYRIBEXDeleteFolderEventArgs = New CYRIBEXDeleteFolderEventArgs(StrVal_DeleteName:=e.AddPath _
+                                                                                                   , IntVal_EndStyle:=CYRIBEXDeleteFolder_EndStyle.Running)
                     ' The sender is always Nothing; handlers get the path only from DeleteName.
                     RaiseEvent Event_DeleteFolderOneFile(Nothing, IntTempEndStyle)
 
@@ -99,7 +101,7 @@ Partial Public Class NSDFile
                     If IntTempEndStyle.DeleteStop Then ' 削除中止
                         e.SearchStop = True
                         Me.BlnCls_StopDeleteFolder = True
-                        Me.IntCls_EndStyle = NSDDeleteFolder_EndStyle.UserStop
+                        Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.UserStop
 
                     Else
                         ' The file is deleted only after the handler had a chance to stop, so a
@@ -110,23 +112,23 @@ Partial Public Class NSDFile
                     IntTempEndStyle = Nothing
                 Else
                     e.SearchStop = True
-                    Me.IntCls_EndStyle = NSDDeleteFolder_EndStyle.UserStop
+                    Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.UserStop
                 End If
             Catch ex As Exception
             End Try
         End Sub
 
-        Private Sub DeleteFolder_OneAllFolderCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs) ' フォルダ削除(フォルダ)
+        Private Sub DeleteFolder_OneAllFolderCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs) ' フォルダ削除(フォルダ)
             Try
                 If Me.BlnCls_StopDeleteFolder = False Then
-                    Dim IntTempEndStyle As NSDDeleteFolderEventArgs = New NSDDeleteFolderEventArgs(StrVal_DeleteName:=e.AddPath _
-                                                                                                   , IntVal_EndStyle:=NSDDeleteFolder_EndStyle.Running)
+                    Dim IntTempEndStyle As CYRIBEXDeleteFolderEventArgs = New CYRIBEXDeleteFolderEventArgs(StrVal_DeleteName:=e.AddPath _
+                                                                                                   , IntVal_EndStyle:=CYRIBEXDeleteFolder_EndStyle.Running)
                     RaiseEvent Event_DeleteFolderOneFolder(Nothing, IntTempEndStyle)
 
                     If IntTempEndStyle.DeleteStop Then ' 削除中止
                         e.SearchStop = True
                         Me.BlnCls_StopDeleteFolder = True
-                        Me.IntCls_EndStyle = NSDDeleteFolder_EndStyle.UserStop
+                        Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.UserStop
 
                     Else
                         Dim Bln_Delete As Boolean = True
@@ -157,7 +159,7 @@ Partial Public Class NSDFile
                     IntTempEndStyle = Nothing
                 Else
                     e.SearchStop = True
-                    Me.IntCls_EndStyle = NSDDeleteFolder_EndStyle.UserStop
+                    Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.UserStop
                 End If
             Catch ex As Exception
             End Try
@@ -167,9 +169,9 @@ Partial Public Class NSDFile
         ''' The end event reports the final end style and whether a stop was requested. The Finally
         ''' releases the listing collections even if a handler throws.
         ''' </summary>
-        Private Sub DeleteFolder_EndCallBack(ByVal sender As System.Object, ByVal e As NSDFileFolderListEventArgs) ' フォルダ削除(終了)
+        Private Sub DeleteFolder_EndCallBack(ByVal sender As System.Object, ByVal e As CYRIBEXFileFolderListEventArgs) ' フォルダ削除(終了)
             Try
-                Dim IntTempEndStyle As NSDDeleteFolderEventArgs = New NSDDeleteFolderEventArgs(StrVal_DeleteName:=Nothing _
+                Dim IntTempEndStyle As CYRIBEXDeleteFolderEventArgs = New CYRIBEXDeleteFolderEventArgs(StrVal_DeleteName:=Nothing _
                                                                                                , IntVal_EndStyle:=Me.IntCls_EndStyle)
                 IntTempEndStyle.DeleteStop = Me.BlnCls_StopDeleteFolder
                 RaiseEvent Event_DeleteFolderEnd(Nothing, IntTempEndStyle)
@@ -182,7 +184,7 @@ Partial Public Class NSDFile
             End Try
         End Sub
 
-        Public Class NSDDeleteFolderEventArgs ' イベント引数クラス定義
+        Public Class CYRIBEXDeleteFolderEventArgs ' イベント引数クラス定義
             Inherits EventArgs
 
             Private Bln_Stop As Boolean = False ' 停止
@@ -192,7 +194,7 @@ Partial Public Class NSDFile
             ''' </summary>
             Private IntCls_EndStyle As Integer = Nothing ' 終了スタイル
 
-            Public Sub New(ByVal StrVal_DeleteName As String, ByVal IntVal_EndStyle As NSDDeleteFolder_EndStyle) ' コンストラクタ
+            Public Sub New(ByVal StrVal_DeleteName As String, ByVal IntVal_EndStyle As CYRIBEXDeleteFolder_EndStyle) ' コンストラクタ
                 Try
                     Me.StrCls_DeletePath = StrVal_DeleteName
                     Me.IntCls_EndStyle = IntVal_EndStyle
@@ -207,7 +209,7 @@ Partial Public Class NSDFile
                 End Get
             End Property
 
-            Public ReadOnly Property EndStyle As NSDDeleteFolder_EndStyle  ' 終了スタイル
+            Public ReadOnly Property EndStyle As CYRIBEXDeleteFolder_EndStyle  ' 終了スタイル
                 Get
                     Return Me.IntCls_EndStyle
                 End Get
@@ -228,9 +230,9 @@ Partial Public Class NSDFile
 
         End Class
 
-        Public Delegate Sub DeleteFolderEventHandler(ByVal sender As System.Object, ByVal e As NSDDeleteFolderEventArgs)
+        Public Delegate Sub DeleteFolderEventHandler(ByVal sender As System.Object, ByVal e As CYRIBEXDeleteFolderEventArgs)
 
-        Public Enum NSDDeleteFolder_EndStyle ' 終了スタイル
+        Public Enum CYRIBEXDeleteFolder_EndStyle ' 終了スタイル
             NoErr = 0
             Running = 1 ' 実行中
             ErrStop = 2 ' エラー停止
@@ -239,7 +241,7 @@ Partial Public Class NSDFile
         End Enum
 
     End Class
-    Public Class NSDFileComparerEventArgs ' イベント引数クラス定義
+    Public Class CYRIBEXFileComparerEventArgs ' イベント引数クラス定義
         Inherits EventArgs
 
         Private BlnCls_Stop As Boolean = False ' チェック停止
@@ -283,17 +285,19 @@ Partial Public Class NSDFile
 
     End Class
 
-    Partial Public Class NSDTextFile
+    Partial Public Class CYRIBEXTextFile
         Implements IDisposable
 
-        Private Cls_File As NSDFile ' ファイル処理
+        Private Cls_File As CYRIBEXFile ' ファイル処理
+#If False Then
         Private Cls_Sw As System.IO.StreamWriter ' ストリーム
+#End If
         Private BlnCls_StreamOpen As Boolean ' ストリームオープン
         Private Cls_WFs As System.IO.FileStream
         Private StrCls_FileName As String ' ファイル名
 
         Public Sub New()
-            Cls_File = New NSDFile
+            Cls_File = New CYRIBEXFile
             Cls_Sw = Nothing
             BlnCls_StreamOpen = False
             Cls_WFs = Nothing

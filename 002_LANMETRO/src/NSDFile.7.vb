@@ -1,9 +1,9 @@
 Imports System.IO
 Imports System.Text
 
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
     Implements IDisposable
-    Partial Public Class NSDTextFile
+    Partial Public Class CYRIBEXTextFile
         Implements IDisposable
 
         ''' <summary>
@@ -995,13 +995,13 @@ Partial Public Class NSDFile
         ''' <param name="StrVal_TextData">追記したいテキスト</param>
         ''' <param name="ClsVal_Encoding">文字コード</param>
         ''' <param name="StrVal_NewLineCode">改行コード</param>
-        ''' <param name="IntVal_BOMStyle">BOMの設定方法:NSDFile.NSD_BOM_Style</param>
+        ''' <param name="IntVal_BOMStyle">BOMの設定方法:CYRIBEXFile.CYRIBEX_BOM_Style</param>
         ''' <returns>正常終了した場合true,異常終了した場合falseを返します。</returns>
         Public Function AppendStartOneLine(StrVal_FileName As String, _
                                             StrVal_TextData As String, _
                                             ClsVal_Encoding As Encoding, _
                                             StrVal_NewLineCode As String, _
-                                            Optional ByVal IntVal_BOMStyle As NSD_BOM_Style = NSD_BOM_Style.CheckAndSet_BOM _
+                                            Optional ByVal IntVal_BOMStyle As CYRIBEX_BOM_Style = CYRIBEX_BOM_Style.CheckAndSet_BOM _
                                         ) As Boolean
 
             'default value
@@ -1015,7 +1015,7 @@ Partial Public Class NSDFile
                     ''追加テキストソース配列
                     Dim StrAry_AddTargetTextTmp As String() = Nothing
                     ''１行目が配列として選択されます。
-                    StrAry_AddTargetTextTmp = StrVal_TextData.Split(StrVal_NewLineCode, StringSplitOptions.None)
+                    StrAry_AddTargetTextTmp = StrVal_TextData.Split({StrVal_NewLineCode}, StringSplitOptions.None)
 
                     ' Only the first piece before the first newline is inserted. Text that starts
                     ' with the newline gives an empty first piece, which AppendStartNLine skips,
@@ -1172,14 +1172,14 @@ Partial Public Class NSDFile
         ''' <param name="StrVal_TextData">追記したいテキスト</param>
         ''' <param name="ClsVal_Encoding">文字コード</param>
         ''' <param name="StrVal_NewLineCode">改行コード</param>
-        ''' <param name="IntVal_BOMStyle">BOMの設定方法:NSDFile.NSD_BOM_Style</param>
+        ''' <param name="IntVal_BOMStyle">BOMの設定方法:CYRIBEXFile.CYRIBEX_BOM_Style</param>
         ''' <param name="BlnVal_LastNullAdd">追記したいテキストindex配列最終が空欄の場合最後に改行付加有りでnull追加</param>
         ''' <param name="IntVal_OneReadBufferSize">一度に読み込むサイズ</param>
         Public Function AppendStartNLine(StrVal_FileName As String, _
                                            StrVal_TextData As String, _
                                            ClsVal_Encoding As Encoding, _
                                            StrVal_NewLineCode As String, _
-                                           Optional ByVal IntVal_BOMStyle As NSD_BOM_Style = NSD_BOM_Style.CheckAndSet_BOM, _
+                                           Optional ByVal IntVal_BOMStyle As CYRIBEX_BOM_Style = CYRIBEX_BOM_Style.CheckAndSet_BOM, _
                                            Optional ByVal BlnVal_LastNullAdd As Boolean = False, _
                                            Optional ByVal IntVal_OneReadBufferSize As Integer = 4096 _
                                            ) As Long
@@ -1280,7 +1280,7 @@ Partial Public Class NSDFile
                                 Select Case IntVal_BOMStyle
                                     ' A new file gets a BOM only for these two styles, and only
                                     ' when GetBOMCode returns nonzero.
-                                    Case NSD_BOM_Style.Set_BOM, NSD_BOM_Style.CheckAndNewSet_BOM
+                                    Case CYRIBEX_BOM_Style.Set_BOM, CYRIBEX_BOM_Style.CheckAndNewSet_BOM
 
                                         Dim ByteAryTmp_BOM As Byte() = Nothing
                                         If GetBOMCode(ClsVal_Encoding, ByteAryTmp_BOM) Then
@@ -1357,7 +1357,7 @@ Partial Public Class NSDFile
                                         Select Case IntVal_BOMStyle
                                             ' Only NotSet_BOM takes this shortcut. Every other
                                             ' style falls through to the general path below.
-                                            Case NSD_BOM_Style.NotSet_BOM
+                                            Case CYRIBEX_BOM_Style.NotSet_BOM
 
                                                 FileStreamTmp_w.Position = 0
                                                 FileStreamTmp_w.Write(ByteAryTmp_AddText, 0, ByteAryTmp_AddText.Length)
@@ -1438,7 +1438,7 @@ Partial Public Class NSDFile
                                         ' one. The CheckAnd styles keep the file's own state.
                                         ' Example: a 100-byte file with a 3-byte BOM, 20 bytes of
                                         ' text and NotSet_BOM gives 117.
-                                        Case NSD_BOM_Style.Set_BOM
+                                        Case CYRIBEX_BOM_Style.Set_BOM
                                             If BlnTmp_Fband_stOK = True Then
                                                 'pass bytecount
                                                 LngTmp_FinishWrite_ALLWriter = LngTmp_FileLength + ByteAryTmp_AddText.Length
@@ -1446,7 +1446,7 @@ Partial Public Class NSDFile
                                                 'add byte
                                                 LngTmp_FinishWrite_ALLWriter = LngTmp_FileLength + ByteAryTmp_AddText.Length + IntTmp_BOMcount
                                             End If
-                                        Case NSD_BOM_Style.NotSet_BOM
+                                        Case CYRIBEX_BOM_Style.NotSet_BOM
                                             If BlnTmp_Fband_stOK = True Then
                                                 'cut byte
                                                 LngTmp_FinishWrite_ALLWriter = LngTmp_FileLength + ByteAryTmp_AddText.Length - IntTmp_BOMcount
@@ -1455,7 +1455,7 @@ Partial Public Class NSDFile
                                                 LngTmp_FinishWrite_ALLWriter = LngTmp_FileLength + ByteAryTmp_AddText.Length
                                             End If
 
-                                        Case NSD_BOM_Style.CheckAndSet_BOM, NSD_BOM_Style.CheckAndNewSet_BOM
+                                        Case CYRIBEX_BOM_Style.CheckAndSet_BOM, CYRIBEX_BOM_Style.CheckAndNewSet_BOM
                                             'pass pinbyte
                                             LngTmp_FinishWrite_ALLWriter = LngTmp_FileLength + ByteAryTmp_AddText.Length
 
@@ -1536,9 +1536,9 @@ Partial Public Class NSDFile
                                     Select Case IntVal_BOMStyle
                                         ' Set_BOM always writes the encoding's BOM, whether or not
                                         ' the file had one.
-                                        Case NSD_BOM_Style.Set_BOM
+                                        Case CYRIBEX_BOM_Style.Set_BOM
                                             FileStreamTmp_w.Write(ByteAryTmp_ByteCode_tmp, 0, ByteAryTmp_ByteCode_tmp.Length)
-                                        Case NSD_BOM_Style.CheckAndSet_BOM, NSD_BOM_Style.CheckAndNewSet_BOM
+                                        Case CYRIBEX_BOM_Style.CheckAndSet_BOM, CYRIBEX_BOM_Style.CheckAndNewSet_BOM
                                             ' CheckAnd styles write the BOM back only if the file
                                             ' already had one.
                                             If BlnTmp_Fband_stOK = True Then

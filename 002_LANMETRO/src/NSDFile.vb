@@ -1,5 +1,5 @@
 Imports System.IO
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
 
 #Region "共有メソッド "
     ''' <summary>

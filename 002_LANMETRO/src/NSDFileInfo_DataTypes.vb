@@ -2,8 +2,9 @@ Option Explicit On
 Option Strict On
 
 Imports System.Collections
-Partial Public Class NSDFile
+Partial Public Class CYRIBEXFile
 #Region "定数,変数,構造体 "
+#If False Then
     ''' <summary>
     ''' Separator string used to split the search pattern passed to GetFileList into several
     ''' patterns. Empty pieces between separators are dropped there.
@@ -21,6 +22,7 @@ Partial Public Class NSDFile
     Public Cls_SFileInfo As SortedList
     '=================================================================================
     Public IntCls_StringComparison As StringComparison                     '比較区分
+#End If
 
 #End Region
 #Region "WindowsAPI"
@@ -30,7 +32,7 @@ Partial Public Class NSDFile
     ''' <summary>
     '''    機能: ファイル一覧取得の実行状態区分
     ''' </summary>
-    Public ReadOnly Property IsGetFileRunning As NSD_File_Run_Style
+    Public ReadOnly Property IsGetFileRunning As CYRIBEX_File_Run_Style
         Get
             ' Set to Running when GetFileList starts. GetFileList resets it to NotRunning only
             ' when it returns False.

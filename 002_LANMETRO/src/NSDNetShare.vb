@@ -1,4 +1,4 @@
-Public Class NSDNetShare
+Public Class CYRIBEXNetShare
     Implements IDisposable
 
     ''' <summary>

@@ -1,18 +1,18 @@
 Imports System.Reflection
 Imports System.Runtime.InteropServices
-Imports LANMETRO.NSDData
-Imports LANMETRO.NSDData.NSD_DATA_STYLE
+Imports LANMETRO.CYRIBEXData
+Imports LANMETRO.CYRIBEXData.CYRIBEX_DATA_STYLE
 
 
 ''' <summary>
 ''' Inspects structure fields by their upper-cased type names. Only types whose full name starts
 ''' with "System." are recognised; any other field type gets 0, Nothing or Type_Unknown.
 ''' </summary>
-Public Class NSDStrcInfo
+Public Class CYRIBEXStrcInfo
     ''' <summary>
     ''' 数据结构包含的NSD字段的类型信息
     ''' </summary>
-    Public Enum NSD_FieldType
+    Public Enum CYRIBEX_FieldType
         ''' <summary>
         ''' Values run from 0 in declaration order, so inserting a member renumbers every later one.
         ''' Short, Integer, Long, UShort, UInteger, ULong and Date only come from an enum field's
@@ -113,7 +113,7 @@ Public Class NSDStrcInfo
                                     ' the underlying type. For example, a field named
                                     ' Integer_Color is read as "INTEGER". A name without an
                                     ' underscore is used whole.
-                                    mTypeName = Val_OneField.Name.ToUpper().Split("_"c, StringSplitOptions.None)(0)
+                                    mTypeName = Val_OneField.Name.ToUpper().Split({"_"c}, StringSplitOptions.None)(0)
                                     mGetEnumFlag = True
                                 Case "BYTE"
                                     mOneDataSize = Marshal.SizeOf(Of Byte)(0)
@@ -207,7 +207,7 @@ Public Class NSDStrcInfo
     ''' <param name="Val_Object">若字段为（注意不是数组，指的可用值类型传参数或Object传参数的复合不可用值类型的结构传参数）结构类型则传入相应的数据并指定要获取它的数据大小IntVal_FieldSize为DataSize</param>
     ''' <returns>返回欲求的字节长度(字符串为所能容纳的最大长度)</returns>
     ''' <remarks></remarks>
-    Friend Function GetOneFieldSize(Val_OneField As FieldInfo, IntVal_FieldSize As NSD_Field_Size_Style, ByRef IntRef_DataStyle As NSD_DATA_STYLE, Optional Val_Object As Object = Nothing) As Integer
+    Friend Function GetOneFieldSize(Val_OneField As FieldInfo, IntVal_FieldSize As NSD_Field_Size_Style, ByRef IntRef_DataStyle As CYRIBEX_DATA_STYLE, Optional Val_Object As Object = Nothing) As Integer
         ' Returns 0 and leaves IntRef_DataStyle as the caller passed it when the type is outside
         ' the System namespace. The same applies when an exception occurs before a case assigns
         ' it.
@@ -243,7 +243,7 @@ Public Class NSDStrcInfo
                             ' the prefix, or with STYLE_OBJECT. Once the loop ends, the caller
                             ' therefore receives that style and not STYLE_ENUM.
                             IntRef_DataStyle = STYLE_ENUM '赋值该字段的数据样式
-                            mTypeName = Val_OneField.Name.ToUpper().Split("_"c, StringSplitOptions.None)(0) '获取它的实际类型(可以直接这样，也可以用FieldInfo.FieldType获取类型并做一些处理如GetType().UnderlyingSystemType或IsEnum判断）
+                            mTypeName = Val_OneField.Name.ToUpper().Split({"_"c}, StringSplitOptions.None)(0) '获取它的实际类型(可以直接这样，也可以用FieldInfo.FieldType获取类型并做一些处理如GetType().UnderlyingSystemType或IsEnum判断）
                             mGetEnumFlag = True '变量赋值为“是枚举”
                         Case "BYTE" 'If已确定类型(设置或获取相关基本数据类型Case出并设值)
                             IntRef_DataStyle = STYLE_BYTE
@@ -562,7 +562,7 @@ Public Class NSDStrcInfo
                     mGetEnumFlag = False
                     Select Case mTypeName
                         Case "ENUM"
-                            mTypeName = Val_OneField.Name.ToUpper().Split("_"c, StringSplitOptions.None)(0)
+                            mTypeName = Val_OneField.Name.ToUpper().Split({"_"c}, StringSplitOptions.None)(0)
                             mGetEnumFlag = True
                         Case "BYTE"
                             ' Convert turns Nothing into the type's zero value, so a missing value
@@ -659,7 +659,7 @@ Public Class NSDStrcInfo
                     mGetEnumFlag = False
                     Select Case mFieldType
                         Case "ENUM"
-                            mFieldType = Val_OneField.Name.ToUpper().Split("_"c, StringSplitOptions.None)(0)
+                            mFieldType = Val_OneField.Name.ToUpper().Split({"_"c}, StringSplitOptions.None)(0)
                             ' The next pass replaces this with the code of the type named by the
                             ' prefix. If the prefix names no listed type, nothing matches on that
                             ' pass and Type_Enum remains the result.

@@ -2,6 +2,7 @@ Option Explicit On
 
 Imports System.Runtime.InteropServices
 Public Class NSDPG_Main
+#If False Then
     Public Class NSD_EncodeInfo
 
         Private Str_Name As String = Nothing
@@ -26,8 +27,9 @@ Public Class NSDPG_Main
             Return Str_Name.ToString
         End Function
     End Class
+#End If
 
-    Public Class NSD_IntInfo
+    Public Class CYRIBEX_IntInfo
         Private Str_Name As String = Nothing
         Private myvalue As Integer = Nothing
 

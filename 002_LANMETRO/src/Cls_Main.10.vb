@@ -124,6 +124,46 @@ Partial Public Class Cls_Main
             Return BlnRet
         End Function
 
+        '==========================================================================================
+        '関数名：Public Function GetLmshareAccess(ByVal StrVal_PathName As String,
+        '　　　　ByRef ClsRef_ShareListInfo As ShareListInfo, ByRef StrRef_ErrMsg As String) As Boolean
+        '戻り値：True=定常終了　False=異常終了
+        '機能　：共有（\\サーバー名\共有名）のアクセス権を取得する
+        '機能説明　
+        '　ClsRef_ShareListInfo:共有名とアクセス権（AccessInfo）
+        '　StrRef_ErrMsg:Windowsがエラーを返した時のメッセージ（成功時はNothing）
+        '==========================================================================================
+        Public Function GetLmshareAccess(ByVal StrVal_PathName As String,
+                                         ByRef ClsRef_ShareListInfo As ShareListInfo,
+                                         ByRef StrRef_ErrMsg As String) As Boolean
+            ' False comes back for an empty name and when the lookup could not run at all
+            ' (exception, for example no advapi32 on Linux). When Windows answered with an error
+            ' code, the result is True, ClsRef_ShareListInfo is Nothing and StrRef_ErrMsg holds
+            ' the error text.
+            Dim BlnRet As Boolean = False
+            ClsRef_ShareListInfo = Nothing
+            StrRef_ErrMsg = Nothing
+            Try
+                If String.IsNullOrEmpty(StrVal_PathName) = False Then
+                    Dim ClsLoc_ShareListInfo As New ShareListInfo
+                    ClsLoc_ShareListInfo.ShareName = StrVal_PathName
+                    ClsLoc_ShareListInfo.Path = StrVal_PathName
+                    Dim IntLoc_ErrCode As Integer = 0
+                    If Main_FolderFileList.GetACLInfo(StrVal_PathName, ClsLoc_ShareListInfo.AccessInfo, False, IntLoc_ErrCode) = True Then
+                        ClsRef_ShareListInfo = ClsLoc_ShareListInfo
+                        BlnRet = True
+                    ElseIf IntLoc_ErrCode > 0 Then
+                        StrRef_ErrMsg = New System.ComponentModel.Win32Exception(IntLoc_ErrCode).Message
+                        BlnRet = True
+                    End If
+                Else
+                End If
+            Catch ex As Exception
+
+            End Try
+            Return BlnRet
+        End Function
+
         '----------------------------------------------------------------------
         '名前：ShareAccessInfo
         '----------------------------------------------------------------------
@@ -443,6 +483,156 @@ Partial Public Class Cls_Main
 
             End Try
             Return BlnRet
+        End Function
+
+        '==========================================================================================
+        '関数名：Public Shared Function GetACLInfo(ByVal StrVal_Path As String,
+        '　　　　ByRef ClsRef_AccessInfo() As Cls_Main.Main_ShareList.ShareAccessInfo,
+        '　　　　ByVal BlnVal_FileObject As Boolean, Optional ByRef IntRef_ErrCode As Integer = 0) As Boolean
+        '戻り値：True=定常終了　False=異常終了
+        '機能　：ファイル・フォルダー（BlnVal_FileObject=True）または共有（False）のアクセス権を取得する
+        '機能説明　
+        '　ClsRef_AccessInfo:アクセス許可・拒否のエントリー（DACLが無い時はNothing）
+        '　IntRef_ErrCode:0=成功　正の値=Windowsのエラーコード　-1=例外
+        '==========================================================================================
+        Public Shared Function GetACLInfo(ByVal StrVal_Path As String,
+                                          ByRef ClsRef_AccessInfo() As Cls_Main.Main_ShareList.ShareAccessInfo,
+                                          ByVal BlnVal_FileObject As Boolean,
+                                          Optional ByRef IntRef_ErrCode As Integer = 0) As Boolean
+            ' Every exception is caught here (on Linux the advapi32 calls throw
+            ' DllNotFoundException), so the listing that calls this keeps its entry.
+            Dim BlnRet As Boolean = False
+            Dim ClsLoc_Security As New CYRIBEXSecurity
+            Dim IntLoc_pSD As IntPtr = IntPtr.Zero
+            Dim IntLoc_AclSize As IntPtr = IntPtr.Zero
+            ClsRef_AccessInfo = Nothing
+            IntRef_ErrCode = -1
+            Try
+                Dim IntLoc_pOwner As IntPtr = IntPtr.Zero
+                Dim IntLoc_pGroup As IntPtr = IntPtr.Zero
+                Dim IntLoc_pDacl As IntPtr = IntPtr.Zero
+                Dim IntLoc_pSacl As IntPtr = IntPtr.Zero
+                Dim IntLoc_ObjectType As CYRIBEXSecurity.SE_OBJECT_TYPE = CYRIBEXSecurity.SE_OBJECT_TYPE.SE_LMSHARE
+                If BlnVal_FileObject = True Then
+                    IntLoc_ObjectType = CYRIBEXSecurity.SE_OBJECT_TYPE.SE_FILE_OBJECT
+                End If
+                IntRef_ErrCode = ClsLoc_Security.APIGetNamedSecurityInfo(StrVal_Path, IntLoc_ObjectType,
+                                                                         CYRIBEXSecurity.SECURITY_INFORMATION.DACL_SECURITY_INFORMATION,
+                                                                         IntLoc_pOwner, IntLoc_pGroup, IntLoc_pDacl, IntLoc_pSacl, IntLoc_pSD)
+                If IntRef_ErrCode <> 0 Then
+                    Return False
+                End If
+                'DACLが無い（NULL DACL）時はエントリーなし
+                If IntLoc_pDacl = IntPtr.Zero Then
+                    Return True
+                End If
+
+                'エントリー数を取得
+                Dim IntLoc_SizeLength As Integer = Marshal.SizeOf(GetType(CYRIBEXSecurity.ACL_SIZE_INFORMATION))
+                IntLoc_AclSize = Marshal.AllocHGlobal(IntLoc_SizeLength)
+                If ClsLoc_Security.APIGetAclInformation(IntLoc_pDacl, IntLoc_AclSize, IntLoc_SizeLength,
+                                                        CYRIBEXSecurity.ACL_INFORMATION_CLASS.AclSizeInformation) = 0 Then
+                    IntRef_ErrCode = Marshal.GetLastWin32Error()
+                    Return False
+                End If
+                Dim StrcLoc_AclSize As CYRIBEXSecurity.ACL_SIZE_INFORMATION =
+                    Marshal.PtrToStructure(IntLoc_AclSize, GetType(CYRIBEXSecurity.ACL_SIZE_INFORMATION))
+
+                Dim ClsLoc_List As New List(Of Cls_Main.Main_ShareList.ShareAccessInfo)
+                For IntLoc_Cn As Integer = 0 To StrcLoc_AclSize.AceCount - 1
+                    Dim IntLoc_pAce As IntPtr = IntPtr.Zero
+                    If CInt(ClsLoc_Security.APIGetAce(IntLoc_pDacl, IntLoc_Cn, IntLoc_pAce)) = 0 Then
+                        Continue For
+                    End If
+                    Dim StrcLoc_Ace As CYRIBEXSecurity.ACCESS_ALLOWED_ACE =
+                        Marshal.PtrToStructure(IntLoc_pAce, GetType(CYRIBEXSecurity.ACCESS_ALLOWED_ACE))
+                    ' Only allow and deny entries share the header, mask, identifier layout read
+                    ' here; object and other entries are skipped.
+                    Select Case StrcLoc_Ace.Header.AceType
+                        Case CYRIBEXSecurity.ACE_TYPE.ACCESS_ALLOWED_ACE_TYPE, CYRIBEXSecurity.ACE_TYPE.ACCESS_DENIED_ACE_TYPE
+                        Case Else
+                            Continue For
+                    End Select
+
+                    Dim ClsLoc_One As New Cls_Main.Main_ShareList.ShareAccessInfo
+                    With ClsLoc_One
+                        .AceType = StrcLoc_Ace.Header.AceType
+                        .AccessMask = StrcLoc_Ace.Mask
+                        .AccessInfoName = GetAccessInfoName(.AceType, .AccessMask)
+
+                        'SIDはエントリーの先頭から8バイト目（ヘッダー4バイト＋マスク4バイト）
+                        Dim IntLoc_pSid As IntPtr = IntPtr.Add(IntLoc_pAce, 8)
+                        Dim IntLoc_NameLength As Integer = 0
+                        Dim IntLoc_DomainLength As Integer = 0
+                        Dim IntLoc_Use As Integer = 0
+                        Dim IntLoc_pName As IntPtr = IntPtr.Zero
+                        Dim IntLoc_pDomain As IntPtr = IntPtr.Zero
+                        '1回目で必要な文字数を取得し、2回目で名前を取得する
+                        ClsLoc_Security.APILookupAccountSid(Nothing, IntLoc_pSid, IntLoc_pName, IntLoc_NameLength,
+                                                            IntLoc_pDomain, IntLoc_DomainLength, IntLoc_Use)
+                        Try
+                            IntLoc_pName = Marshal.AllocHGlobal((IntLoc_NameLength + 1) * Marshal.SystemDefaultCharSize)
+                            IntLoc_pDomain = Marshal.AllocHGlobal((IntLoc_DomainLength + 1) * Marshal.SystemDefaultCharSize)
+                            If ClsLoc_Security.APILookupAccountSid(Nothing, IntLoc_pSid, IntLoc_pName, IntLoc_NameLength,
+                                                                   IntLoc_pDomain, IntLoc_DomainLength, IntLoc_Use) <> 0 Then
+                                .AccountName = Marshal.PtrToStringAuto(IntLoc_pName)
+                                .DomainName = Marshal.PtrToStringAuto(IntLoc_pDomain)
+                                .Int_Use = IntLoc_Use
+                            Else
+                                'アカウント名が分からない時はSIDの文字列
+                                .DomainName = New System.Security.Principal.SecurityIdentifier(IntLoc_pSid).Value
+                                .Int_Use = CYRIBEXSecurity.SID_NAME_USE.SidTypeUnknown
+                            End If
+                        Finally
+                            Marshal.FreeHGlobal(IntLoc_pName)
+                            Marshal.FreeHGlobal(IntLoc_pDomain)
+                        End Try
+                    End With
+                    ClsLoc_List.Add(ClsLoc_One)
+                Next
+                ClsRef_AccessInfo = ClsLoc_List.ToArray()
+                BlnRet = True
+            Catch ex As Exception
+                IntRef_ErrCode = -1
+            Finally
+                If IntLoc_AclSize <> IntPtr.Zero Then
+                    Marshal.FreeHGlobal(IntLoc_AclSize)
+                End If
+                'GetNamedSecurityInfoが確保したセキュリティ記述子を解放する
+                If IntLoc_pSD <> IntPtr.Zero Then
+                    ClsLoc_Security.APILocalFree(IntLoc_pSD)
+                End If
+            End Try
+            Return BlnRet
+        End Function
+
+        '==========================================================================================
+        '関数名：Private Shared Function GetAccessInfoName(ByVal IntVal_AceType As CYRIBEXSecurity.ACE_TYPE,
+        '　　　　ByVal IntVal_Mask As CYRIBEXSecurity.FILE_TYPE) As String
+        '戻り値：アクセス権の表示名（例：許可(フルコントロール)）
+        '==========================================================================================
+        Private Shared Function GetAccessInfoName(ByVal IntVal_AceType As CYRIBEXSecurity.ACE_TYPE,
+                                                  ByVal IntVal_Mask As CYRIBEXSecurity.FILE_TYPE) As String
+            Dim StrLoc_Kind As String
+            Dim IntLoc_Modify As Integer = CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_ALL Or CYRIBEXSecurity.STD_TYPE.STD_DELETE
+            Dim IntLoc_ReadExecute As Integer = CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_READ Or CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_EXECUTE
+            If (IntVal_Mask And CYRIBEXSecurity.FILE_TYPE.FILE_ALL_ACCESS) = CYRIBEXSecurity.FILE_TYPE.FILE_ALL_ACCESS Then
+                StrLoc_Kind = "フルコントロール"
+            ElseIf (IntVal_Mask And IntLoc_Modify) = IntLoc_Modify Then
+                StrLoc_Kind = "変更"
+            ElseIf (IntVal_Mask And IntLoc_ReadExecute) = IntLoc_ReadExecute Then
+                StrLoc_Kind = "読み取りと実行"
+            ElseIf (IntVal_Mask And CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_READ) = CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_READ Then
+                StrLoc_Kind = "読み取り"
+            ElseIf (IntVal_Mask And CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_WRITE) = CYRIBEXSecurity.FILE_TYPE.FILE_GENERIC_WRITE Then
+                StrLoc_Kind = "書き込み"
+            Else
+                StrLoc_Kind = "特殊なアクセス許可"
+            End If
+            If IntVal_AceType = CYRIBEXSecurity.ACE_TYPE.ACCESS_DENIED_ACE_TYPE Then
+                Return "拒否(" & StrLoc_Kind & ")"
+            End If
+            Return "許可(" & StrLoc_Kind & ")"
         End Function
 
         '----------------------------------------------------------------------

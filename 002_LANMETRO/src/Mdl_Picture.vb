@@ -181,7 +181,7 @@ Friend Module Mdl_Picture
                     ' RotateFlip changes imgSource in place before it is drawn. The cases that
                     ' turn the picture draw it with width and height swapped to match the bitmap
                     ' allocated above.
-                    Select Case Mdl_ExifEx.IntPub_Picture_Orientation
+                    Select Case IntVal_Orientation
                         Case 0, 1
                             cg.DrawImage(imgSource, 0, 0, IntWk_Width, IntWk_Height)
                         Case 2

@@ -137,7 +137,7 @@ Public Class CYRIBEXNetShare
     ''' Field order and sizes must match the native record, since entries are read one after another
     ''' from the returned buffer.
     ''' </summary>
-    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1, CharSet:=System.Runtime.InteropServices.CharSet.Auto)>
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet:=System.Runtime.InteropServices.CharSet.Auto)>
     Public Structure SHAER_INFO_502_Strc
         Dim shi502_netname As IntPtr
         Dim shi502_type As STYPE
@@ -226,4 +226,70 @@ Public Class CYRIBEXNetShare
             Cls_ShareInfo503List = Value
         End Set
     End Property
+
+    '==========================================================================================
+    '関数名：Public Function GetShareEnum502(ByVal StrVal_ServerName As String) As Boolean
+    '戻り値：True=定常終了　False=異常終了
+    '機能　：指定したサーバーの共有情報（レベル502）を取得する
+    '機能説明　
+    '　Cls_ShareInfo502List:SHAER_INFO_502のコレクション（前回の内容は消してから格納する）
+    '==========================================================================================
+    Public Function GetShareEnum502(ByVal StrVal_ServerName As String) As Boolean
+        ' NetShareEnum returns an error code, 0 on success. Any other code, or an exception such
+        ' as DllNotFoundException where Netapi32 does not exist, gives False.
+        Dim BlnRet As Boolean = False
+        Try
+            If Cls_ShareInfo502List Is Nothing Then
+                Cls_ShareInfo502List = New ArrayList
+            Else
+                Cls_ShareInfo502List.Clear()
+            End If
+
+            Dim IntLoc_Resume As IntPtr = IntPtr.Zero
+            Dim IntLoc_Ret As Integer = 0
+            Dim IntLoc_StrcSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(GetType(SHAER_INFO_502_Strc))
+            Do
+                Dim IntLoc_Buffer As IntPtr = IntPtr.Zero
+                Dim IntLoc_EntriesRead As Integer = 0
+                Dim IntLoc_TotalEntries As Integer = 0
+                IntLoc_Ret = NetShareEnum(StrVal_ServerName, NSDShareInfoNo.SHAER_INFO_502, IntLoc_Buffer, MAX_PREFERRED_LENGTH,
+                                          IntLoc_EntriesRead, IntLoc_TotalEntries, IntLoc_Resume)
+                Try
+                    If IntLoc_Ret = 0 OrElse IntLoc_Ret = ERROR_MORE_DATA Then
+                        'バッファーに並んだSHARE_INFO_502を順に読み出す
+                        For i As Integer = 0 To IntLoc_EntriesRead - 1
+                            Dim StrcLoc_Info As SHAER_INFO_502_Strc = System.Runtime.InteropServices.Marshal.PtrToStructure(
+                                IntPtr.Add(IntLoc_Buffer, i * IntLoc_StrcSize), GetType(SHAER_INFO_502_Strc))
+                            Dim ClsLoc_Info As New SHAER_INFO_502
+                            With ClsLoc_Info
+                                .NetName = System.Runtime.InteropServices.Marshal.PtrToStringUni(StrcLoc_Info.shi502_netname)
+                                .Type = StrcLoc_Info.shi502_type
+                                .Remark = System.Runtime.InteropServices.Marshal.PtrToStringUni(StrcLoc_Info.shi502_remark)
+                                .Permissions = StrcLoc_Info.shi502_permissions
+                                .Max_Uses = StrcLoc_Info.shi502_max_uses
+                                .Current_Uses = StrcLoc_Info.shi502_current_uses
+                                .Path = System.Runtime.InteropServices.Marshal.PtrToStringUni(StrcLoc_Info.shi502_path)
+                                .Passwd = System.Runtime.InteropServices.Marshal.PtrToStringUni(StrcLoc_Info.shi502_passwd)
+                                .Reserved = StrcLoc_Info.shi502_reserved
+                                .Security_Descriptor = StrcLoc_Info.shi502_security_descriptor
+                            End With
+                            Cls_ShareInfo502List.Add(ClsLoc_Info)
+                        Next
+                    End If
+                Finally
+                    'APIが確保したバッファーを解放する
+                    If IntLoc_Buffer <> IntPtr.Zero Then
+                        NetApiBufferFree(IntLoc_Buffer)
+                    End If
+                End Try
+            Loop While IntLoc_Ret = ERROR_MORE_DATA
+
+            If IntLoc_Ret = 0 Then
+                BlnRet = True
+            End If
+        Catch ex As Exception
+
+        End Try
+        Return BlnRet
+    End Function
 End Class

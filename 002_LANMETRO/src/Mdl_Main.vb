@@ -3,6 +3,7 @@ Option Explicit On
 
 Imports CsOSIDLibrary
 Imports Microsoft.Office.Interop
+Imports Microsoft.Office.Interop.Excel
 
 Public Module Mdl_Main
 

@@ -30,7 +30,7 @@ Partial Public Class Frm_Main
 
             Dim Str1 As String
             Str1 = "フォルダーをドラッグ＆ドロップで指定できます。"
-            Txt_Folder2_1.PlaceholderText = Str1
+            'Txt_Folder2_1.PlaceholderText = Str1
             With Cls_TextInfo(0)
                 .TxtBox.SetTextBox = Txt_Folder2_1
                 .TxtBox.SetTextBox.Text = SysInfo.Str_Folder2_1
@@ -43,7 +43,7 @@ Partial Public Class Frm_Main
                 .TxtBox.InputCustomMsg = "Excelファイルがあるフォルダー①のフルパス名を入力してください。"
             End With
 
-            Txt_Folder2_2.PlaceholderText = Str1
+            'Txt_Folder2_2.PlaceholderText = Str1
             With Cls_TextInfo(1)
                 .TxtBox.SetTextBox = Txt_Folder2_2
                 .TxtBox.SetTextBox.Text = SysInfo.Str_Folder2_2
@@ -62,7 +62,7 @@ Partial Public Class Frm_Main
 
             Dim Str2 As String
             Str2 = "Excel用ファイル(xls,xlsx,xlsm)をドラッグ＆ドロップで指定できます。"
-            Txt_File1.PlaceholderText = Str2
+            'Txt_File1.PlaceholderText = Str2
             With Cls_TextInfo(2)
                 .TxtBox.SetTextBox = Txt_File1
                 .TxtBox.SetTextBox.Text = SysInfo.Str_File1
@@ -75,7 +75,7 @@ Partial Public Class Frm_Main
                 .TxtBox.InputCustomMsg = "Excelファイル①のフルパス名を入力してください。"
             End With
 
-            Txt_File2.PlaceholderText = Str2
+            'Txt_File2.PlaceholderText = Str2
             With Cls_TextInfo(3)
                 .TxtBox.SetTextBox = Txt_File2
                 .TxtBox.SetTextBox.Text = SysInfo.Str_File2
@@ -90,7 +90,7 @@ Partial Public Class Frm_Main
 
             Dim Str3 As String
             Str3 = "フォルダーをドラッグ＆ドロップで指定できます。"
-            Txt_Result.PlaceholderText = Str3
+            'Txt_Result.PlaceholderText = Str3
             With Cls_TextInfo(4)
                 .TxtBox.SetTextBox = Txt_Result
                 .TxtBox.SetTextBox.Text = SysInfo.Str_ResultFolder

@@ -284,7 +284,8 @@ Public Class Dialog_Option
                 Select Case Int_CallSourceStyle
                     Case CallSourceStyle.Style_ViewResult
 
-                        For Each tmp_tabCtl As TabPage In TabControl1.TabPages
+                        TabControl1.SelectedTab = TP_ListDisp
+                        For Each tmp_tabCtl As TabPage In New ArrayList(TabControl1.TabPages)
 
                             Dim StrName As String = tmp_tabCtl.Name
 

@@ -271,9 +271,9 @@ Partial Public Class Frm_ViewResult
                 Dim strBasePath As String = zenvavexFile.GetFolderPath(CSVFilePath, False)
                 Dim strFile As String = zenvavexFile.GetFileName(csvInfo.File1)
                 Dim strFileNameFoldr As String = zenvavexFile.GetFolderPath(csvInfo.File1, False)
-                Dim strFoldr As String() = strFileNameFoldr.Split("\")
+                Dim strFoldr As String() = strFileNameFoldr.Split(IO.Path.DirectorySeparatorChar)
 
-                Dim strPath1 As String = strBasePath & "\" & strFile
+                Dim strPath1 As String = strBasePath & IO.Path.DirectorySeparatorChar & strFile
                 If zenvavexFile.IsFile(csvInfo.File1) = False Then
                     Dim bln As Boolean = False
                     ' Each round adds one more trailing folder of the old path. With old folder
@@ -295,10 +295,10 @@ Partial Public Class Frm_ViewResult
                         strPath1 = strBasePath
                         k = 0
                         For i As Integer = j To strFoldr.Length - 1
-                            strPath1 = strPath1 & "\" & strFoldr(i)
+                            strPath1 = strPath1 & IO.Path.DirectorySeparatorChar & strFoldr(i)
                             k = k + 1
                         Next
-                        strPath1 = strPath1 & "\" & strFile
+                        strPath1 = strPath1 & IO.Path.DirectorySeparatorChar & strFile
 
                         j = j - 1
                     End While

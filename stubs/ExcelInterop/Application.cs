@@ -7,7 +7,9 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Reflection;
 using System.Runtime.InteropServices;
+using System.Text;
 using System.Text.RegularExpressions;
 using NPOI.SS.UserModel;
 
@@ -20,6 +22,7 @@ namespace Microsoft.Office.Interop.Excel
 
         public Application()
         {
+            SystemCodePageProvider.PutFirst();
             _workbooks = new Workbooks(this);
         }
 
@@ -115,6 +118,48 @@ namespace Microsoft.Office.Interop.Excel
             {
                 workbook.Close(false);
             }
+        }
+    }
+
+    /// <summary>
+    /// NPOI's zip code (SharpZipLib) asks Encoding.GetEncoding(0) for every zip stream it reads or writes. The host
+    /// program registers System.Text.Encoding.CodePages' provider, whose answer for code page 0 calls kernel32
+    /// (GetCPInfoExW) and throws on Mono, and the runtime asks the providers in the order they were registered.
+    /// This provider, put first, answers code page 0 as the runtime does without providers (Encoding.Default) and
+    /// leaves every other code page to the others. Real Excel runs in a process of its own and never meets this.
+    /// </summary>
+    internal sealed class SystemCodePageProvider : EncodingProvider
+    {
+        private static readonly SystemCodePageProvider Instance = new SystemCodePageProvider();
+
+        /// <summary>Puts this provider ahead of those already registered (Mono's private list).</summary>
+        internal static void PutFirst()
+        {
+            FieldInfo providers = typeof(EncodingProvider).GetField("s_providers", BindingFlags.NonPublic | BindingFlags.Static);
+            FieldInfo sync = typeof(EncodingProvider).GetField("s_InternalSyncObject", BindingFlags.NonPublic | BindingFlags.Static);
+            if (providers == null || sync == null)
+            {
+                return;
+            }
+            lock (sync.GetValue(null))
+            {
+                var list = new List<EncodingProvider> { Instance };
+                if (providers.GetValue(null) is EncodingProvider[] registered)
+                {
+                    list.AddRange(Array.FindAll(registered, p => p != Instance));
+                }
+                providers.SetValue(null, list.ToArray());
+            }
+        }
+
+        public override Encoding GetEncoding(int codepage)
+        {
+            return codepage == 0 ? Encoding.Default : null;
+        }
+
+        public override Encoding GetEncoding(string name)
+        {
+            return null;
         }
     }
 }

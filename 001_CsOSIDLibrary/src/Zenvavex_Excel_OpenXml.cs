@@ -61,13 +61,13 @@ namespace CsOSIDLibrary
                     {
                         sFolderPath = sExcelFilePath_Folder.Substring(sFolderPath_Folder.Length);
                     }
-                    if (sFolderPath.StartsWith("\\"))
+                    if (sFolderPath.StartsWith(Path.DirectorySeparatorChar.ToString()))
                     {
                         sFolderPath = sFolderPath.Substring(1);
                     }
                     if (sFolderPath.Length > 0)
                     {
-                        sFolderPath = sFolderPath.Replace("\\", "#");
+                        sFolderPath = sFolderPath.Replace(Path.DirectorySeparatorChar.ToString(), "#");
                         if (sFolderPath.EndsWith("#") == false)
                         {
                             sFolderPath += "#";

@@ -227,25 +227,6 @@ Public Class CompareJobTests
         Next
     End Sub
 
-    Private Shared Sub CallPrivate(ByVal ObjVal As Object, ByVal StrName As String, ByVal ParamArray ObjArgs() As Object)
-        ObjVal.GetType().GetMethod(StrName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ObjVal, ObjArgs)
-    End Sub
-
-    ''' <summary>フォームの文字列（キャプションと内部の文字列フィールド）</summary>
-    Private Shared Function GetFormStrings(ByVal FrmVal As Form) As String
-        Dim StrAll As String = FrmVal.Text
-        Dim TypeOne As Type = FrmVal.GetType()
-        Do While TypeOne IsNot Nothing AndAlso TypeOne IsNot GetType(Form)
-            For Each FieldOne As FieldInfo In TypeOne.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
-                If FieldOne.FieldType Is GetType(String) Then
-                    StrAll &= vbLf & CStr(FieldOne.GetValue(FrmVal))
-                End If
-            Next
-            TypeOne = TypeOne.BaseType
-        Loop
-        Return StrAll
-    End Function
-
     ''' <summary>調査結果.csv（既定の Shift-JIS）の見出しを除いた行</summary>
     Private Shared Function ReadResultCsv(ByVal StrRun As String) As List(Of String())
         Dim ListRows As New List(Of String())

@@ -102,11 +102,7 @@ Public Class ExcelTests
                 Sub()
                     For Each FrmOne As Form In Application.OpenForms.Cast(Of Form).ToArray()
                         If FrmOne.Modal AndAlso Not FrmOne.InvokeRequired Then
-                            Dim StrAll As String = FrmOne.Text
-                            For Each FieldOne As FieldInfo In FrmOne.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-                                If FieldOne.FieldType Is GetType(String) Then StrAll &= vbLf & CStr(FieldOne.GetValue(FrmOne))
-                            Next
-                            StrMessages.Add(StrAll)
+                            StrMessages.Add(GetFormStrings(FrmOne))
                             FrmOne.Close()
                         End If
                     Next

@@ -73,19 +73,4 @@ Public Class LicenceTests
         Assert.False(BlnPub_SampleProgram)
     End Sub
 
-    ''' <summary>フォームが持つ文字列（キャプションと内部の文字列フィールド）</summary>
-    Private Shared Function GetFormStrings(ByVal FrmVal As Form) As String
-        Dim StrAll As String = FrmVal.Text
-        Dim TypeOne As Type = FrmVal.GetType()
-        Do While TypeOne IsNot Nothing AndAlso TypeOne IsNot GetType(Form)
-            For Each FieldOne As FieldInfo In TypeOne.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
-                If FieldOne.FieldType Is GetType(String) Then
-                    StrAll &= vbLf & CStr(FieldOne.GetValue(FrmVal))
-                End If
-            Next
-            TypeOne = TypeOne.BaseType
-        Loop
-        Return StrAll
-    End Function
-
 End Class

@@ -1,3 +1,5 @@
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports DocumentFormat.OpenXml
@@ -7,7 +9,7 @@ Imports A = DocumentFormat.OpenXml.Drawing
 Imports S = DocumentFormat.OpenXml.Spreadsheet
 
 ''' <summary>
-''' テスト用の Excel ブック（.xlsx）と PNG 画像を作る。
+''' テスト用の Excel ブック（.xlsx）と PNG 画像を作る。フォームを調べる補助も置く。
 ''' </summary>
 Friend Module TestBooks
 
@@ -80,5 +82,25 @@ Friend Module TestBooks
             WbPart.Workbook.Save()
         End Using
     End Sub
+
+    ''' <summary>フォームの文字列（キャプションと内部の文字列フィールド）</summary>
+    Friend Function GetFormStrings(ByVal FrmVal As Form) As String
+        Dim StrAll As String = FrmVal.Text
+        Dim TypeOne As Type = FrmVal.GetType()
+        Do While TypeOne IsNot Nothing AndAlso TypeOne IsNot GetType(Form)
+            For Each FieldOne As FieldInfo In TypeOne.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
+                If FieldOne.FieldType Is GetType(String) Then
+                    StrAll &= vbLf & CStr(FieldOne.GetValue(FrmVal))
+                End If
+            Next
+            TypeOne = TypeOne.BaseType
+        Loop
+        Return StrAll
+    End Function
+
+    ''' <summary>Private のメソッドを呼ぶ</summary>
+    Friend Function CallPrivate(ByVal ObjVal As Object, ByVal StrName As String, ParamArray ObjArgs() As Object) As Object
+        Return ObjVal.GetType().GetMethod(StrName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ObjVal, ObjArgs)
+    End Function
 
 End Module

@@ -89,10 +89,6 @@ Public Class ViewResultTests
         Loop
     End Sub
 
-    Private Shared Function CallPrivate(ByVal ObjVal As Object, ByVal StrName As String, ParamArray ObjArgs() As Object) As Object
-        Return ObjVal.GetType().GetMethod(StrName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ObjVal, ObjArgs)
-    End Function
-
     Private Shared Function GetPrivate(Of T)(ByVal ObjVal As Object, ByVal StrName As String) As T
         Return CType(ObjVal.GetType().GetField(StrName, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(ObjVal), T)
     End Function

@@ -109,34 +109,27 @@ Public Module Mdl_FileFolder
 #End Region
 
 #Region "ファイル・フォルダー操作"
+    ' DeleteFolder 以外は CYRIBEXFile の同名メソッドをインスタンスなしで呼ぶためのもの。
+
     ''' <summary>ファイルが存在するか</summary>
     Public Function IsFile(ByVal StrVal_FileName As String) As Boolean
-        Return Not String.IsNullOrEmpty(StrVal_FileName) AndAlso File.Exists(StrVal_FileName)
+        Using ClsLoc_File As New CYRIBEXFile
+            Return ClsLoc_File.IsFile(StrVal_FileName)
+        End Using
     End Function
 
     ''' <summary>ファイル削除（読み取り専用も削除）</summary>
     Public Function DeleteFile(ByVal StrVal_FileName As String) As Boolean
-        Try
-            If IsFile(StrVal_FileName) Then
-                File.SetAttributes(StrVal_FileName, FileAttributes.Normal)
-                File.Delete(StrVal_FileName)
-            End If
-            Return True
-        Catch ex As Exception
-            Return False
-        End Try
+        Using ClsLoc_File As New CYRIBEXFile
+            Return ClsLoc_File.DeleteFile(StrVal_FileName)
+        End Using
     End Function
 
     ''' <summary>フォルダー作成（途中のフォルダーも作成）</summary>
     Public Function CreateFolder(ByVal StrVal_FolderName As String) As Boolean
-        Try
-            If Not Directory.Exists(StrVal_FolderName) Then
-                Directory.CreateDirectory(StrVal_FolderName)
-            End If
-            Return True
-        Catch ex As Exception
-            Return False
-        End Try
+        Using ClsLoc_File As New CYRIBEXFile
+            Return ClsLoc_File.CreateFolder(StrVal_FolderName)
+        End Using
     End Function
 
     ''' <summary>フォルダーを中身ごと削除</summary>
@@ -151,17 +144,11 @@ Public Module Mdl_FileFolder
         End Try
     End Function
 
-    ''' <summary>フォルダーを中身ごと取り除く（読み取り専用属性を外してから削除）</summary>
+    ''' <summary>フォルダーをごみ箱へ移す</summary>
     Public Function RemoveFolder(ByVal StrVal_FolderName As String) As Boolean
-        Try
-            If Not String.IsNullOrEmpty(StrVal_FolderName) AndAlso Directory.Exists(StrVal_FolderName) Then
-                For Each StrLoc_File As String In Directory.GetFiles(StrVal_FolderName, "*", SearchOption.AllDirectories)
-                    File.SetAttributes(StrLoc_File, FileAttributes.Normal)
-                Next
-            End If
-        Catch ex As Exception
-        End Try
-        Return DeleteFolder(StrVal_FolderName)
+        Using ClsLoc_File As New CYRIBEXFile
+            Return ClsLoc_File.RemoveFolder(StrVal_FolderName)
+        End Using
     End Function
 #End Region
 

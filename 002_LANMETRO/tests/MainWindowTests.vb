@@ -87,4 +87,26 @@ Public Class MainWindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub VersionDialog_ShowsTheCopyright_AndTheSystemInformation()
+        Dim StrCopyright As String = Nothing
+        Dim IntRows As Integer = -1
+        Using FrmMain As New Frm_Main, TimerLoc As New Timer With {.Interval = 200}
+            AddHandler TimerLoc.Tick,
+                Sub()
+                    For Each FrmAbout As SFrm_About In Application.OpenForms.OfType(Of SFrm_About).ToArray()
+                        StrCopyright = FrmAbout.Label3.Text
+                        IntRows = FrmAbout.ListView1.Items.Count
+                        FrmAbout.Close()
+                    Next
+                End Sub
+            TimerLoc.Start()
+            CallPrivate(FrmMain, "TSMI_Version_Click", FrmMain.TSMI_Version, EventArgs.Empty)      'ヘルプ → バージョン情報
+        End Using
+        Dim AttrCopyright = GetType(Frm_Main).Assembly.GetCustomAttribute(Of AssemblyCopyrightAttribute)()
+        Assert.NotNull(AttrCopyright)
+        Assert.Equal(AttrCopyright.Copyright, StrCopyright)
+        Assert.Equal(9, IntRows)
+    End Sub
+
 End Class

@@ -562,7 +562,7 @@ namespace CsOSIDLibrary
                                 }
                             }
                         }
-                        bret = true;
+                        bret = (dirs == null || dirs.Length == 0) && (Directory.GetFiles(sRunFolderName, "*.*", SearchOption.AllDirectories).Length == 0);
                     }
                     catch (Exception)
                     {

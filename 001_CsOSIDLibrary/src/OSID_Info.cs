@@ -27,8 +27,8 @@ namespace CsOSIDLibrary
         public double dHistInfo_Gray { get; set; }
         public double dHistInfo_CreateCLAHE { get; set; }
         public double dHistInfo_BitwiseNot { get; set; }
-        public double dMatchShapes { get; set; } = 99999999;
-        public double dMatchShapes_Edge { get; set; } = 99999999;
+        public double dMatchShapes { get; set; } = Zenvavex_RunStep.dNotComparable;
+        public double dMatchShapes_Edge { get; set; } = Zenvavex_RunStep.dNotComparable;
 
         public double dGanmaCorrectionValue { get; set; } = 1;
         public int iGanmaCount { get; set; } = 1;

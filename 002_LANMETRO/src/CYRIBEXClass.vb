@@ -747,7 +747,11 @@ Public Class CYRIBEXClass
                                             ' share that array and end up full of Nothing. The
                                             ' copy is shallow, so the item objects are shared, but
                                             ' only the array slots are cleared.
-                                            Me.Cls_List = ClsTmp.Cls_List.Clone
+                                            If ClsTmp.Cls_List IsNot Nothing Then
+                                                Me.Cls_List = ClsTmp.Cls_List.Clone
+                                            Else
+                                                Me.Cls_List = Nothing
+                                            End If
                                             Me.IntCls_SelectPatternNo = ClsTmp.IntCls_SelectPatternNo
                                         Catch ex As Exception
                                             Int_ReTryCount = Int_ReTryCount + 1
@@ -805,10 +809,12 @@ Public Class CYRIBEXClass
                 Dim Int_Point As Integer = StrFolderName.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
                 If Int_Point <> -1 Then
                     StrFolderName = StrFolderName.Substring(0, Int_Point)
+                Else
+                    StrFolderName = String.Empty
                 End If
 
                 ' FileMode.Create does not create folders, so the parent folder is made first.
-                If Not System.IO.Directory.Exists(StrFolderName) Then
+                If StrFolderName <> String.Empty AndAlso Not System.IO.Directory.Exists(StrFolderName) Then
                     System.IO.Directory.CreateDirectory(StrFolderName)
                 End If
 
@@ -987,6 +993,14 @@ Public Class CYRIBEXClass
                 End If
                 Me.Cls_NotSizeChangeCtrlList.Clear()
 
+                For Each ClsCtrlWork As System.Windows.Forms.Control In Me.Cls_Form.Controls
+                    If Not (TypeOf ClsCtrlWork Is System.Windows.Forms.MenuStrip OrElse TypeOf ClsCtrlWork Is System.Windows.Forms.StatusStrip) Then
+                        GetState(ClsCtrlWork, -1)
+                    End If
+                Next
+
+                Return True
+
             Catch ex As Exception
 
             End Try
@@ -1137,6 +1151,7 @@ Public Class CYRIBEXClass
                     ' SetOneStateStyle puts each control's recorded Anchor back after its
                     ' SetBounds. Adding the two flags equals Or because they are distinct bits.
                     CType(Me.Cls_StateList(Int_Index), ControlState).Ctrl.Anchor = System.Windows.Forms.AnchorStyles.Left + System.Windows.Forms.AnchorStyles.Top
+                    CType(Me.Cls_StateList(Int_Index), ControlState).Bln_Change = False
                 Next
 
                 'フォームの開始サイズを設定
@@ -1208,6 +1223,8 @@ Public Class CYRIBEXClass
                         SetOneStateStyle(ClsTmp, Sng_Rate, Sng_FontSize)
                     End If
                 Next
+
+                Return True
 
             Catch ex As Exception
 
@@ -1419,7 +1436,9 @@ Public Class CYRIBEXClass
         ''' <remarks></remarks>
         Protected Overrides Sub Paint(ByVal graphics As System.Drawing.Graphics, ByVal clipBounds As System.Drawing.Rectangle, ByVal cellBounds As System.Drawing.Rectangle, ByVal rowIndex As Integer, ByVal cellState As System.Windows.Forms.DataGridViewElementStates, ByVal value As Object, ByVal formattedValue As Object, ByVal errorText As String, ByVal cellStyle As System.Windows.Forms.DataGridViewCellStyle, ByVal advancedBorderStyle As System.Windows.Forms.DataGridViewAdvancedBorderStyle, ByVal paintParts As System.Windows.Forms.DataGridViewPaintParts)
             'セルを塗りつぶす
-            graphics.FillRectangle(New System.Drawing.SolidBrush(cellStyle.BackColor), cellBounds)
+            Using Brsh As New System.Drawing.SolidBrush(cellStyle.BackColor)
+                graphics.FillRectangle(Brsh, cellBounds)
+            End Using
             '次の再描画では行ヘッダセルの背景色を描画しないようにする
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts And Not DataGridViewPaintParts.Background)
         End Sub
@@ -1508,7 +1527,9 @@ Public Class CYRIBEXClass
                         ' A file that cannot be loaded throws here and ends the loop. Images
                         ' already added stay, and the remaining files are not added, so their
                         ' indexes do not exist.
-                        Cls_ImageList.Images.Add(System.Drawing.Image.FromFile(StrFlName(I)))
+                        Using Img As System.Drawing.Image = System.Drawing.Image.FromFile(StrFlName(I))
+                            Cls_ImageList.Images.Add(New System.Drawing.Bitmap(Img))
+                        End Using
                     Next
                 End If
 
@@ -1919,7 +1940,7 @@ Public Class CYRIBEXClass
         Data_Sample = 0                 'サンプルデータ
         <System.Xml.Serialization.XmlEnum("1")>
         Data_Input = 1                  '入力データ
-        <System.Xml.Serialization.XmlEnum("1")>
+        <System.Xml.Serialization.XmlEnum("2")>
         Data_SampleCheck = 2            'サンプルデータ（入力データが存在する場合はそちらにする）
 
     End Enum

@@ -262,6 +262,7 @@ Partial Public Class CYRIBEXFile
                  ByVal Val_Control As CYRIBEX_Asynchronization_DispControl) As Boolean
             'ファイル検索戻り値
             Dim BlnRtn As Boolean = False
+            Dim BlnListCreated As Boolean = False
 
             ' Set before the Try, so the Finally can reset it on every path where GetFileList did
             ' not return True.
@@ -362,6 +363,7 @@ Partial Public Class CYRIBEXFile
                         Cls_FileAndFolder_GetList = Nothing
                     End If
                     Cls_FileAndFolder_GetList = New CYRIBEXFile
+                    BlnListCreated = True
 
                     'ファイル検索開始
                     BlnRtn = Cls_FileAndFolder_GetList.GetFileList( _
@@ -377,9 +379,9 @@ Partial Public Class CYRIBEXFile
                 IntCls_CopyFolder_EndStyle = CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.ErrStop
             Finally
                 If BlnRtn = False Then
-                    ' The end event is raised here only when no list object exists, that is, when
-                    ' the method failed before creating one.
-                    If Cls_FileAndFolder_GetList Is Nothing Then
+                    ' The end event is raised here only when this call created no list object, that
+                    ' is, when the method failed before creating one.
+                    If BlnListCreated = False Then
                         '終了処理を終了する為のイベントハンドラー追加
                         AddHandler_Event_CopyFolderEnd(EventVal_CopyFolderEnd)
                         'コピー終了イベント発生

@@ -331,6 +331,8 @@ Public Class CYRIBEXDate
 
       End With
 
+      GetDayformatInfo = True
+
     Catch ex As Exception
     End Try
 
@@ -353,7 +355,7 @@ Public Class CYRIBEXDate
       If StrVal_FormatString.StartsWith("和暦") = True Then
         Dim StrL_FormatString As String = Nothing
 
-        StrL_FormatString = StrVal_FormatString.Substring(2)
+        StrL_FormatString = StrVal_FormatString.Substring(4)
 
         ' 和暦用カルチャを作る
         Dim cltja As New System.Globalization.CultureInfo("ja-JP", True)

@@ -291,7 +291,7 @@ Partial Public Class CYRIBEXFile
                                                             CType(NDsp.Obj_Control, Control).Text = _
                                                                     NDsp.Str_SourceText & _
                                                                     NDsp.Str_AddBeforeText & _
-                                                                    Fix(CDbl(ClsVal_CopyInfo.Offset) / CDbl(ClsVal_CopyInfo.SourceFileSize) * 100) & _
+                                                                    If(ClsVal_CopyInfo.SourceFileSize = 0, 100.0, Fix(CDbl(ClsVal_CopyInfo.Offset) / CDbl(ClsVal_CopyInfo.SourceFileSize) * 100)) & _
                                                                     NDsp.Str_AddAfterText
                                                     End Select
                                             End Select

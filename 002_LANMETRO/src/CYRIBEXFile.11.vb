@@ -208,7 +208,7 @@ Partial Public Class CYRIBEXFile
                                                     ' zero raises no error.
                                                     Case CYRIBEXFile.CYRIBEX_DispControl_TextStyle.CopyFolder_Parsent
                                                         DirectCast(.Obj_Control, Control).Text = .Str_SourceText & .Str_AddBeforeText &
-                                                         Fix((ClsVal_FolderInfo.Int_FileCount + ClsVal_FolderInfo.Int_SkipFileCount + ClsVal_FolderInfo.Int_CopyErrFileCount) / ClsVal_FolderInfo.Int_AllFileCount * 100) & .Str_AddAfterText
+                                                         Fix(If(ClsVal_FolderInfo.Int_AllFileCount = 0, 0, (ClsVal_FolderInfo.Int_FileCount + ClsVal_FolderInfo.Int_SkipFileCount + ClsVal_FolderInfo.Int_CopyErrFileCount) / ClsVal_FolderInfo.Int_AllFileCount * 100)) & .Str_AddAfterText
                                                     ' Only FileCountBeforeName entries add text. Each
                                                     ' count is written as its DispName followed by the
                                                     ' number, and the counts are joined with "/". For
@@ -414,12 +414,14 @@ Partial Public Class CYRIBEXFile
 
         ''' <summary>
         ''' Before the first call, SetSortType must have been given at least one entry, because null
-        ''' handling and FileSize read index 0; FileName_FileSize also reads index 1, so it needs
-        ''' two entries. With ASC at index 0 a null x returns -1 and nulls sort first; with DESC
+        ''' handling and FileSize read index 0; FileName_FileSize and FullPathName_FileSize also read
+        ''' index 1, so they need two entries. With ASC at index 0 a null x returns -1 and nulls sort first; with DESC
         ''' they sort last.
         ''' </summary>
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            If x Is Nothing Then
+            If x Is Nothing AndAlso y Is Nothing Then
+                Return 0
+            ElseIf x Is Nothing Then
                 Return Int_X_Small(0)
             ElseIf y Is Nothing Then
                 Return Int_Y_Small(0)
@@ -439,15 +441,27 @@ Partial Public Class CYRIBEXFile
                         If Int_Comp <> 0 Then
                             Return Int_Comp
                         End If
-                    ' The size check is reached only when the two full paths compare equal, so
-                    ' size only orders entries that tie on path.
+                    ' The size check is reached only when the two file names compare equal, so
+                    ' size only orders entries that tie on name.
                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                        Dim Int_Comp As Integer = String.Compare(x.FullName, y.FullName, Int_ComparisonType)
+                        Dim Int_Comp As Integer = String.Compare(x.Name, y.Name, Int_ComparisonType)
                         If Int_Comp <> 0 Then
                             Return Int_Comp
                         End If
                         ' The second entry sets the direction for size: ASC returns 1 when x is
                         ' larger, so smaller files come first.
+                        If x.Length > y.Length Then
+                            Return Int_Y_Small(1)
+                        ElseIf x.Length < y.Length Then
+                            Return Int_X_Small(1)
+                        End If
+                        ' Files of the same name and size in different folders stay distinct keys.
+                        Return String.Compare(x.FullName, y.FullName, Int_ComparisonType)
+                    Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
+                        Dim Int_Comp As Integer = String.Compare(x.FullName, y.FullName, Int_ComparisonType)
+                        If Int_Comp <> 0 Then
+                            Return Int_Comp
+                        End If
                         If x.Length > y.Length Then
                             Return Int_Y_Small(1)
                         ElseIf x.Length < y.Length Then

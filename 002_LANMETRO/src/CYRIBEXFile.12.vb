@@ -196,13 +196,15 @@ Partial Public Class CYRIBEXFile
                                         ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType)
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
                                         ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
-                                    ' A name before the pivot's counts as smaller only if the size
-                                    ' is also smaller; otherwise the result becomes +1 and the
-                                    ' left scan stops. Equal or later names keep the string
-                                    ' result.
+                                    ' FileName_FileSize: an equal name counts as smaller only if
+                                    ' the size is also smaller; otherwise the result becomes +1.
+                                    ' FullPathName_FileSize: a path before the pivot's counts as
+                                    ' smaller only if the size is also smaller; otherwise the
+                                    ' result becomes +1 and the left scan stops. Other cases keep
+                                    ' the string result.
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                        ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType)
-                                        If ComparexResultLeft < 0 Then
+                                        ComparexResultLeft = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
+                                        If ComparexResultLeft = 0 Then
                                             If (Cls_FileInfo(Int_LeftSearchIndex).Length < Cls_CenterFileInfo.Length) Then
                                                 ComparexResultLeft = -1
                                             Else
@@ -253,8 +255,8 @@ Partial Public Class CYRIBEXFile
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
                                         ComparexResultRight = String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                        ComparexResultRight = String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType)
-                                        If ComparexResultRight > 0 Then
+                                        ComparexResultRight = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
+                                        If ComparexResultRight = 0 Then
                                             If (Cls_FileInfo(Int_RightSearchIndex).Length > Cls_CenterFileInfo.Length) Then
                                                 ComparexResultRight = +1
                                             Else

@@ -160,7 +160,7 @@ Partial Public Class CYRIBEXFile
         ''' </summary>
         Private Structure SHFILEINFO
             Public hIcon As IntPtr  ' : the handle to the icon that represents the file
-            Public iIcon As IntPtr  ' : the index of the icon image within the system image list
+            Public iIcon As Integer  ' : the index of the icon image within the system image list
             Public dwAttributes As Integer ' : SFGAO_ flags
             <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=CYRIBEX_MAX_PATH.FullPathLength)>
             Public szDisplayName As String

@@ -139,8 +139,8 @@ Implements IDisposable
     '検索ファイル情報一覧 - フォルダー毎再帰処理用
     Private Function GetFileListSub(ByVal ClsVal_FileGetInfo As FILE_GET_INFO, ByVal StrVal_Path As String) As Boolean
         ' Lists one folder, then recurses into its subfolders. Returns False when the scan is
-        ' stopped or an exception is caught here. A False result makes the caller abandon the
-        ' folders it has not visited yet.
+        ' stopped or an exception is caught here. A False result after a stop makes the caller
+        ' abandon the folders it has not visited yet.
         Dim BlnRet As Boolean
         Try
             BlnRet = False
@@ -474,7 +474,7 @@ Skip_Folder_AddRange:
                             SubDirAryLp = DirInfoLp.GetDirectories()
                             For Each SubDirInfoSelect In SubDirAryLp
                                 Try
-                                    If GetFileListSub(ClsVal_FileGetInfo, SubDirInfoSelect.FullName) Then
+                                    If GetFileListSub(ClsVal_FileGetInfo, SubDirInfoSelect.FullName) OrElse Not BlnCls_StopGetFileList Then
                                     Else
                                         ' BlnRet is still False here, so the False passes up
                                         ' through every ancestor. None of them raises the
@@ -746,7 +746,7 @@ End_Step:
                                    BlnVal_SubFolder,
                                    IntVal_Attributes,
                                    IntVal_NotAttributes,
-                                   True,
+                                   BlnVal_AccessFolder,
                                    EventVal_GetFolderListOneAdd,
                                    EventVal_GetFolderListEnd, SenderObjLp, BlnVal_Synchronization)
         Catch ex As Exception

@@ -36,7 +36,8 @@ Partial Public Class CYRIBEXFile
     '--------------------------------------------------------------------------------
     Private Function GetFileFolderCountSub(ByVal ClsVal_FileGetInfo As FILE_GET_INFO, ByVal StrVal_Path As String) As Boolean
         ' Works depth-first: this folder's files are counted, then the folder itself, then each
-        ' subfolder. Returns False on a stop request or an unexpected error.
+        ' subfolder. Returns False only on a stop request; an unexpected error returns True so
+        ' sibling folders are still counted.
         Dim BlnWk_Result As Boolean = False
         Try
             Dim BlnWk_StopGetFileFolderCount As Boolean = False
@@ -187,6 +188,7 @@ Partial Public Class CYRIBEXFile
             BlnWk_Result = True
         Catch ObjWk_Err As Exception
             'ログを撮る
+            BlnWk_Result = True
         End Try
         Return BlnWk_Result
     End Function

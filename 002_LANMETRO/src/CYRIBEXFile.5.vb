@@ -103,7 +103,7 @@ Partial Public Class CYRIBEXFile
             '判別の開始
             '==============================
             '戻り初期設定
-            IntL_SourceIndex = 0
+            IntL_SourceIndex = IntVal_SearchStartPoint
             BlnL_BreakErr = False
             IntL_SourceSearchStartPos = 0
             Do ' メインループ
@@ -113,9 +113,9 @@ Partial Public Class CYRIBEXFile
                 '==============================
                 BlnL_SorceCheck = True
                 IntL_SourceSearchStartPos = IntL_SourceIndex
-                ' The retry loop ends with False once the start position is greater than the token
-                ' count minus one.
-                If IntL_SourceIndex > StrL_SearchStrArr.Length - 1 Then
+                ' The retry loop ends with False once the start position is past the end of the
+                ' source.
+                If IntL_SourceIndex > IntL_StrTargetLen Then
                     Exit Do
                 End If
                 For IntL_SearchIndex = 0 To StrL_SearchStrArr.Length - 1
@@ -165,6 +165,8 @@ Partial Public Class CYRIBEXFile
                 If BlnL_SorceCheck Then
                     '判別終了
                     BlnL_RetRange = True
+                    IntRef_StartPoint = IntL_SourceSearchStartPos
+                    IntRef_EndPoint = IntL_SourceIndex
                     Exit Do
                 End If
                 If BlnL_BreakErr Then
@@ -397,12 +399,12 @@ Partial Public Class CYRIBEXFile
         ''' <summary>
         ''' 取得したファイル・ディレクトリ名を保存する
         ''' </summary>
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260 * 2)>
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)>
         Public fileName As String = Nothing
         ''' <summary>
         ''' 古い書式の名前（8.3形式）
         ''' </summary>
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=14 * 2)>
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=14)>
         Public alternateFileName As String = Nothing
     End Class
     ''' <summary>
@@ -417,7 +419,7 @@ Partial Public Class CYRIBEXFile
         ''' <param name="fileName">検索するファイル名・フォルダー名</param>
         ''' <param name="findFileData">検索したファイルがオブジェクトデータに返ります</param>
         ''' <returns>検索に使用するハンドルを返します。</returns>
-        Public Declare Unicode Function FindFirstFileW Lib "Kernel32.dll" (ByRef fileName As String, <[In], Out> ByVal findFileData As FindDataW) As IntPtr
+        Public Declare Unicode Function FindFirstFileW Lib "Kernel32.dll" (ByVal fileName As String, <[In], Out> ByVal findFileData As FindDataW) As IntPtr
     End Class
     ''' <summary>
     ''' フォルダーサイズを取得する関数をまとめたクラス
@@ -566,6 +568,7 @@ Partial Public Class CYRIBEXFile
             ' Returns the result of GetFileList. It is False when the folder is missing or setup
             ' throws.
             Dim BlnL_RetVal As Boolean = False
+            Dim BlnL_ListCreated As Boolean = False
             '実行中
             IntCls_GetFolderSizeRun = CYRIBEX_File_Run_Style.Running
             '中止切り替え
@@ -602,6 +605,7 @@ Partial Public Class CYRIBEXFile
                     Cls_FileAndFolder_GetList = Nothing
                 End If
                 Cls_FileAndFolder_GetList = New CYRIBEXFile
+                BlnL_ListCreated = True
                 'フォルダー容量取得スタート
                 BlnL_RetVal = Cls_FileAndFolder_GetList.GetFileList(StrVal_Folder,
                                                         Nothing,
@@ -622,11 +626,11 @@ Partial Public Class CYRIBEXFile
                     If IntCls_EndStyle = CYRIBEXFolderSize_EndStyle.NoErr Then
                         IntCls_EndStyle = CYRIBEXFolderSize_EndStyle.ErrStop
                     End If
-                    ' When the search object was never created, because the folder was missing or
+                    ' When no search object was created in this run, because the folder was missing or
                     ' setup failed first, no end callback can run, so the end event is raised
                     ' here. The end handler is attached again because the early exit skipped the
                     ' registration above.
-                    If Cls_FileAndFolder_GetList Is Nothing Then
+                    If BlnL_ListCreated = False Then
                         AddHandler_Event_GetFolderSizeEnd(EventVal_GetFolderSizeEnd)
                         Dim EvntL_FolderSize As New CYRIBEXFolderSizeEventArgs(LngCls_FileCount, 0, LngCls_FolderCount, LngCls_FolderSize, IntCls_EndStyle)
                         RaiseEvent Event_GetFolderSizeEnd(Me, EvntL_FolderSize)
@@ -865,6 +869,7 @@ Partial Public Class CYRIBEXFile
                     ' next run or Dispose.
                     Cls_FileAndFolder_GetList.Dispose_GetFileList_Collections()
                 End If
+                IntCls_GetFolderSizeRun = CYRIBEX_File_Run_Style.Stop
 
             End Try
 

@@ -257,9 +257,9 @@ Partial Public Class CYRIBEXFile
                 Dim BlnUseSep As Boolean = False
                 If (Int_DispStyle Mod 10000) - IntStyle = 1000 Then BlnUseSep = True
 
-                ' Both the base and 1000 are subtracted here, so the test holds only when the
-                ' digits above the base read exactly 11, as in 11003.
-                If (Int_DispStyle Mod 100000) - IntStyle - 1000 = 10000 Then
+                ' Only the ten-thousands digit is tested here, so scaling applies whether or not
+                ' the separator digit is set, as in 10003 or 11003.
+                If (Int_DispStyle Mod 100000) - (Int_DispStyle Mod 10000) = 10000 Then
                     Select Case LngData
                         ' The bounds are strict. Exactly 1048576 bytes goes to the KB branch and
                         ' shows as 1024 KB; exactly 1024 bytes stays in bytes.

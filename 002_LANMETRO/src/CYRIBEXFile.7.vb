@@ -235,8 +235,7 @@ Partial Public Class CYRIBEXFile
                             ' When the path holds a full-width space before a separator, the
                             ' stream is opened by its bare file name after changing the process
                             ' current directory. The Finally block always restores the directory.
-                            ' If opening fails, the exception is swallowed and the stream stays
-                            ' Nothing.
+                            ' If opening fails, the exception is passed on to the outer handler.
                             If StrLoc_Source.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
                                 Try
                                     Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Source)
@@ -245,12 +244,14 @@ Partial Public Class CYRIBEXFile
                                     End Using
                                     Loc_fsSource = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
                                 Catch ex As Exception
+                                    Throw
                                 Finally
                                     System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
                                 End Try
                             Else
                                 Loc_fsSource = New System.IO.FileStream(StrLoc_Source, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
                             End If
+                            ClearControlParameter.FS_Source = Loc_fsSource
                             Dim Loc_fsTarget As System.IO.FileStream : Loc_fsTarget = Nothing
                             '全角チェック
                             If StrLoc_Target.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
@@ -267,6 +268,7 @@ Partial Public Class CYRIBEXFile
                             Else
                                 Loc_fsTarget = New System.IO.FileStream(StrLoc_Target, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
                             End If
+                            ClearControlParameter.FS_Destination = Loc_fsTarget
                             Dim Loc_fsDestinationRead As System.IO.FileStream : Loc_fsDestinationRead = Nothing
                             ' A second handle on the target is opened only for comparison.
                             ' FileShare.ReadWrite on both target handles lets them stay open
@@ -292,6 +294,7 @@ Partial Public Class CYRIBEXFile
                             ' OpenOrCreate keeps the existing length of the file. Without this
                             ' truncation, overwriting a longer old file would leave its trailing
                             ' bytes after the copied data.
+                            ClearControlParameter.FS_DestinationRead = Loc_fsDestinationRead
                             Loc_fsTarget.SetLength(0)
 
 

@@ -27,6 +27,7 @@ Partial Public Class CYRIBEXFile
         'ファイルのコピーの正確性をチェックするか否かのフラグ(True:チェックする/False:チェックしない)
 
         ''ファイルコピーに関するクラス変数
+        Private Shared ReadOnly Obj_CurrentDirectoryLock As New Object
 
         '#######################################################################################################################
         'メソッド
@@ -256,10 +257,14 @@ NextContinue:
                     Dim FS_Destinations() As IO.FileStream
                     ' Saved so every relative-name open below can put the process-wide current
                     ' directory back.
-                    Dim CurrentDirectory1 As String = System.IO.Directory.GetCurrentDirectory
+                    Dim CurrentDirectory1 As String
+                    SyncLock Obj_CurrentDirectoryLock
+                        CurrentDirectory1 = System.IO.Directory.GetCurrentDirectory
+                    End SyncLock
 
                     'ソースはコピー元アイテムをオープン
                     If Str_SourceFile.IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
+                        SyncLock Obj_CurrentDirectoryLock
                         Try
                             Dim SourceInfo As New IO.FileInfo(Str_SourceFile)
                             Using Class_File As New CYRIBEXFile
@@ -275,6 +280,7 @@ NextContinue:
                         Finally
                             System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
                         End Try
+                        End SyncLock
                     Else
                         FS_Source = New IO.FileStream(Str_SourceFile, IO.FileMode.Open, IO.FileAccess.Read,
                                                       IO.FileShare.Read, 8, Bln_DirectIO)
@@ -301,6 +307,7 @@ NextContinue:
                             End If
 
                             If Str_DestinationFile(Int_ErrCheckCounter).IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
+                                SyncLock Obj_CurrentDirectoryLock
                                 Try
                                     Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
                                     Using Class_File As New CYRIBEXFile
@@ -317,6 +324,7 @@ NextContinue:
                                 Finally
                                     System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
                                 End Try
+                                End SyncLock
                             Else
                                 FS_Destinations(Int_ErrCheckCounter) = New IO.FileStream(Str_DestinationFile(Int_ErrCheckCounter), IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
                                             IO.FileShare.ReadWrite, 8, BlnLoc_SameFileCopy)
@@ -328,6 +336,7 @@ NextContinue:
                                 ' same destination and reads from offset 0 in step with the
                                 ' writes.
                                 If Str_DestinationFile(Int_ErrCheckCounter).IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
+                                    SyncLock Obj_CurrentDirectoryLock
                                     Try
                                         Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
                                         Using Class_File As New CYRIBEXFile
@@ -341,6 +350,7 @@ NextContinue:
                                     Finally
                                         System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
                                     End Try
+                                    End SyncLock
                                 Else
                                     'ファイルのコピーの正確性をチェックする場合はコピー先ストリームを作成
                                     FS_ComparisonDestinations(Int_ErrCheckCounter) = New IO.FileStream(Str_DestinationFile(Int_ErrCheckCounter), IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
@@ -472,6 +482,7 @@ NextContinue:
 
                                             '読み込んだ分を減算
                                             Int_RemainingSize -= Lng_ComparisonReadSize
+                                            Int_BuffIndex += Lng_ComparisonReadSize
                                         Loop
                                         'リードエラーの場合ループを抜ける
                                         If BlnLoc_CopyError = False Then
@@ -544,13 +555,13 @@ NextPoint:
                     End If
                 End With
             Finally
-                ' Streams are closed and the end event raised here only when the file took the
-                ' asynchronous path and the copy did not start. A started asynchronous copy keeps
-                ' its streams open for the callbacks, and the synchronous path ends through
+                ' Streams are closed and the end event raised here only when the copy did not
+                ' start or did not finish. A started asynchronous copy keeps its streams open for
+                ' the callbacks, and a completed synchronous copy ends through
                 ' EndReadWriteCallback.
                 Dim BlnLoc_SourceOverCopyChange As Boolean = False
                 If Bln_DirectIO = False Then
-                    BlnLoc_SourceOverCopyChange = False
+                    BlnLoc_SourceOverCopyChange = (ReturnValue_CopyOK = False AndAlso Str_DestinationFile IsNot Nothing)
                 ElseIf ReturnValue_CopyOK = False Then
                     BlnLoc_SourceOverCopyChange = True
                 End If

@@ -116,6 +116,8 @@ Partial Public Class CYRIBEXFile
 											.FS_DestinationReads(MorLoop).Read(destinitionBuf, 0, destinitionBuf.Length)
 										' A short read-back jumps past the write to target 0.
 										If int32TEMP <> .Lng_ReadSize Then
+											IsError = True
+											EndTypeStyle = CYRIBEXFile.CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.ErrStop
 											GoTo ExitCopy
 										Else
 											' A nonzero memcmp result means the bytes read back
@@ -158,8 +160,10 @@ Partial Public Class CYRIBEXFile
 							' Target 0 is the only asynchronous write. Its callback starts the
 							' next read, so the synchronous writes to targets 1 and up have
 							' already finished when the next block overwrites DataBuff.
-							.FS_Destinations(0).BeginWrite(.DataBuff, 0, Int32_BuffOfs,
-								New System.AsyncCallback(AddressOf EndWritesCallback), ClsDef_Info)
+							If IsError = False Then
+								.FS_Destinations(0).BeginWrite(.DataBuff, 0, Int32_BuffOfs,
+									New System.AsyncCallback(AddressOf EndWritesCallback), ClsDef_Info)
+							End If
 						Catch ex As Exception
 							.CopyErrorStyle(0) = CYRIBEXFile.CYRIBEX_FILECOPY_ERROR_STYLE.STYLE_NOTCOPY
 							IsError = True
@@ -492,9 +496,11 @@ ExitCopy:
 						Try
 							If .FS_Destinations IsNot Nothing Then
 								For NewLoop As Integer = 0 To (.FS_Destinations.Length - 1)
+									If .FS_Destinations(NewLoop) IsNot Nothing Then
 									'Î×Ê§Ê²Ì©ÜÐØÎòÊÊ»Ïâ ¤¤¤³Ê± ¤ÖÒÜÆùÃ×Ô£îÀÊÓÉ£Ê²Ð¡
 									.FS_Destinations(NewLoop).Close()											     'Î×Ê§Ê²Ì©ÜÐØ»Ïâ¤
 									.FS_Destinations(NewLoop).Dispose()											     'Î×Ê§Ê²Ì©ÜÐØ¾¯ÆÈ
+									End If
 									.FS_Destinations(NewLoop) = Nothing
 								Next
 								'Î×Ê§Ê²Ì©ÜÐØÎòÊÊ»Ïâ ¤¤¤³Ê±
@@ -623,7 +629,11 @@ ExitCopy:
 									' target.
 									CYRIBEXCopyFileEventArgs_CYRIBEX_Copy.CopyInfo = ClsRef_FileCopyInfo
 									'TtÊßÞ±ÆüêÏºÄÏ²Ôº§ÙÅÖçï¬ðãÒÅ¹¡ýÙÎã
-									RaiseEvent Event_CopyFileEnd(Nothing, CYRIBEXCopyFileEventArgs_CYRIBEX_Copy)
+									Try
+										RaiseEvent Event_CopyFileEnd(Nothing, CYRIBEXCopyFileEventArgs_CYRIBEX_Copy)
+									Catch ex As Exception
+
+									End Try
 									CYRIBEXCopyFileEventArgs_CYRIBEX_Copy = Nothing
 									RemoveHandler Event_CopyFileEnd, CYRIBEXCopyFile_Temp.IntCls_Instance_Event_Handler
 								End If

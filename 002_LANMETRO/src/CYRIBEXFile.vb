@@ -222,7 +222,9 @@ Partial Public Class CYRIBEXFile
                 Using fs = New FileStream(StrVal_FileName, FileMode.Open, FileAccess.Read)
                     ' ClsRef_Img is assigned only if decoding succeeds. On any failure it keeps
                     ' the caller's value and False is returned.
-                    ClsRef_Img = CType(Image.FromStream(fs).Clone(), Image)
+                    Using ClsWork_Img As Image = Image.FromStream(fs)
+                        ClsRef_Img = CType(ClsWork_Img.Clone(), Image)
+                    End Using
                     '   閉じる
                     fs.Close()
                 End Using
@@ -594,6 +596,11 @@ Partial Public Class CYRIBEXFile
                     If Not String.IsNullOrEmpty(StrVal_ExName) Then
                         StrRet_Name &= "." & StrVal_ExName
                     End If
+                End If
+            Else
+                StrRet_Name = StrWork_RunFileName
+                If Not String.IsNullOrEmpty(StrVal_ExName) Then
+                    StrRet_Name &= "." & StrVal_ExName
                 End If
             End If
         Catch ex As Exception

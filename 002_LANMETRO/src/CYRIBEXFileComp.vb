@@ -826,7 +826,7 @@ Public Class CYRIBEXFileComp
                             End If
 
 
-                        Case CYRIBEXFileCompStyle.Comp_Text
+                        Case CYRIBEXFileCompStyle.Comp_Text, CYRIBEXFileCompStyle.Comp_CheckText
                             '------------------------------------
                             ' text場合はデータで見る
                             '------------------------------------
@@ -1352,7 +1352,8 @@ Public Class CYRIBEXFileComp
                                                                 ' ">" or ";", as inside a content attribute.
                                                                 If strChar = " " OrElse strChar = ">" OrElse strChar = ";" Then
                                                                     If lngDbl = 2 OrElse
-                                                                  lngSingle = 2 Then
+                                                                  lngSingle = 2 OrElse
+                                                                  (lngDbl = 0 AndAlso lngSingle = 0) Then
                                                                         lngCompLen += 1
                                                                     End If
                                                                     Exit Do
@@ -1418,8 +1419,8 @@ Public Class CYRIBEXFileComp
 
                                 ' A row is removed only when the search text begins it, at index 0
                                 ' or right after CR or LF; matches inside a row are stepped past.
-                                ' The removed span runs from the character before the row up to
-                                ' its line break, and that break stays. Example with "#":
+                                ' The removed span runs from the line break before the row up to
+                                ' its own line break, and that break stays. Example with "#":
                                 ' "a\n#x\nb" becomes "a\nb", "a\n#x" becomes "a", and "#x\nb"
                                 ' becomes "\nb".
                                 For lngCnt = 0 To 1 Step 1
@@ -1477,7 +1478,11 @@ Public Class CYRIBEXFileComp
                                             If lngNoRowFeet = 0 Then
                                                 strText = ""
                                             Else
-                                                strText = strText.Substring(0, lngNoRowFeet - 1)
+                                                If lngNoRowFeet >= 2 AndAlso strText.Substring(lngNoRowFeet - 2, 2) = vbCrLf Then
+                                                    strText = strText.Substring(0, lngNoRowFeet - 2)
+                                                Else
+                                                    strText = strText.Substring(0, lngNoRowFeet - 1)
+                                                End If
                                             End If
                                         Else
                                             ' あった場合
@@ -1488,6 +1493,9 @@ Public Class CYRIBEXFileComp
                                                 StrL = ""
                                             Else
                                                 StrL = strText.Substring(0, lngNoRowFeet - 1)
+                                                If lngNoRowFeet >= 2 AndAlso strText.Substring(lngNoRowFeet - 2, 2) = vbCrLf Then
+                                                    StrL = strText.Substring(0, lngNoRowFeet - 2)
+                                                End If
                                             End If
                                             StrR = strText.Substring(lngNoRowAfter)
 

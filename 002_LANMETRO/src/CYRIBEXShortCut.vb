@@ -99,7 +99,7 @@ Partial Public Class CYRIBEXFile
                 Dim StrRet_Name As String = Nothing
                 Try
                     If Me.ObjCls_Shell IsNot Nothing Then
-                        StrRet_Name = Me.ObjCls_Shell.ToString()
+                        StrRet_Name = System.IO.Path.GetFileNameWithoutExtension(Me.StrCls_File)
                     End If
                 Catch ex As Exception
 

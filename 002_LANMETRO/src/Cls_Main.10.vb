@@ -378,6 +378,7 @@ Partial Public Class Cls_Main
                 'フィルリストを取得していく
                 '=========================================
                 Dim DirInfo As DirectoryInfo
+                Dim BlnListOk As Boolean = True
                 ' An empty or Nothing path makes this constructor throw. The outer Catch then
                 ' returns False, leaving both lists new and empty.
                 DirInfo = New DirectoryInfo(StrVal_FolderPath)
@@ -389,7 +390,7 @@ Partial Public Class Cls_Main
                     Dim DirInfoArray() As DirectoryInfo
                     Dim DirInfo2 As DirectoryInfo
                     ' A failure listing subfolders, such as a missing folder or denied access, is
-                    ' swallowed. Files are still collected, and the method still returns True.
+                    ' recorded. Files are still collected, but the method then returns False.
                     DirInfoArray = DirInfo.GetDirectories
                     For Each DirInfo2 In DirInfoArray
                         ' Each folder has its own Try, so one unreadable entry is skipped and the
@@ -426,7 +427,7 @@ Partial Public Class Cls_Main
                         End Try
                     Next
                 Catch ex As Exception
-
+                    BlnListOk = False
                 End Try
 
 
@@ -473,12 +474,12 @@ Partial Public Class Cls_Main
                         End Try
                     Next
                 Catch ex As Exception
-
+                    BlnListOk = False
                 End Try
 
-                ' True is returned even if both listings failed. An empty list does not tell a
-                ' caller whether the folder was empty or could not be read.
-                BlnRet = True
+                ' False is returned if either listing failed, so an empty list with True means
+                ' the folder was read.
+                BlnRet = BlnListOk
             Catch ex As Exception
 
             End Try

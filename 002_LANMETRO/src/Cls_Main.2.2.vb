@@ -457,8 +457,8 @@ Partial Public Class Cls_Main
             ' no Try to catch that.
             Dim StrTargetWord As String = Left(StrRef_Text, IntVal_CheckPoint)
             ' CRLF is tried before LF and CR so that a CRLF pair is skipped as a whole; trying CR
-            ' first would point between the CR and its LF. A later kind is tried only when no
-            ' earlier kind occurs in the range.
+            ' first would point between the CR and its LF. Every kind is tried, and the break
+            ' nearest the check point gives the result.
             Dim StrChkLine() As String = {vbCr & vbLf, vbLf, vbCr}
 
             For IntC As Integer = 0 To StrChkLine.Length - 1
@@ -468,8 +468,9 @@ Partial Public Class Cls_Main
                     ' "c". The CRLF sits at index 2, so the result is 4, the zero-based start of
                     ' "cd". When no break is found 0 is returned, which is also the start of the
                     ' text.
-                    IntRet = IntCrLfPoint + StrChkLine(IntC).Length
-                    Exit For
+                    If IntCrLfPoint + StrChkLine(IntC).Length > IntRet Then
+                        IntRet = IntCrLfPoint + StrChkLine(IntC).Length
+                    End If
                 End If
             Next
             Return IntRet

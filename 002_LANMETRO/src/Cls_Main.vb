@@ -7,6 +7,8 @@ Partial Public Class Cls_Main
 
     Private StrCls_KyCode As String = ""
 
+    Private BlnCls_PgInfoRead As Boolean = False
+
 #End Region
 
 #Region "Byte変換コード用変数----------------------------------------------------------------"
@@ -117,12 +119,11 @@ LLblCont:
 
             If System.IO.File.Exists(StrVal_FileName) = True Then
 
-                ' ReadPgInfoFile swallows its own errors. True here means the file existed, not
-                ' that it was read.
+                ' ReadPgInfoFile swallows its own errors and records whether the file was read.
                 Call ReadPgInfoFile(StrVal_FileName,
                                     ClsRef_PgInfo)
 
-                ReadPgInfo = True
+                ReadPgInfo = BlnCls_PgInfoRead
 
             End If
 
@@ -137,6 +138,8 @@ LLblCont:
     ''' <param name="ClsRef_PgInfo">プロパティオブジェクト</param>
     Private Sub ReadPgInfoFile(ByVal StrVal_FileName As String,
                                ByRef ClsRef_PgInfo As ClsSystemMain.CYRIBEXPgInfo)
+
+        BlnCls_PgInfoRead = False
 
         Try
 
@@ -162,6 +165,7 @@ Retry:
                         ClsRef_PgInfo = SerializeLoc_Manager.Deserialize(FsLoc_File)
                     End If
                     FsLoc_File.Close()
+                    BlnCls_PgInfoRead = True
                 End Using
             Catch ex As Exception
                 ' The retry count is the total number of attempts. With a count of 3, the third
@@ -258,6 +262,7 @@ Retry:
                 ClsLoc_File.CreateFolderToFilePath(StrVal_FileName)
             End Using
 
+            Dim BlnLoc_Written As Boolean = False
             Dim BlnLoc_Retry As Boolean = False
             Dim IntLoc_Cn As Integer = 0
 
@@ -277,6 +282,7 @@ Retry:
                     SerializeLoc_Manager.Serialize(FsLoc_File,
                                                    ClsVal_PgInfo)
                     FsLoc_File.Close()
+                    BlnLoc_Written = True
                 End Using
             Catch ex As Exception
                 IntLoc_Cn = IntLoc_Cn + 1
@@ -292,9 +298,8 @@ Retry:
                 GoTo Retry
             End If
 
-            ' Reached after the retry loop ends whether or not an attempt succeeded. Only an error
-            ' outside that loop leaves False.
-            WritePgInfo = True
+            ' Reached after the retry loop ends. True only when an attempt wrote the file.
+            WritePgInfo = BlnLoc_Written
 
         Catch ex As Exception
             'システムエラーが発生しました。
@@ -365,6 +370,7 @@ Retry:
             If System.IO.File.Exists(StrVal_FileName) = True Then
 
 
+                Dim BlnLoc_Read As Boolean = False
                 Dim BlnLoc_Retry As Boolean = False
                 Dim IntLoc_Cn As Integer = 0
 
@@ -383,6 +389,7 @@ Retry:
                         ' and uses up the retries, leaving the object passed in.
                         ClsRef_LockInfo = SerializeLoc_Manager.Deserialize(FsLoc_File)
                         FsLoc_File.Close()
+                        BlnLoc_Read = True
                     End Using
                 Catch ex As Exception
                     IntLoc_Cn = IntLoc_Cn + 1
@@ -398,8 +405,8 @@ Retry:
                     GoTo Retry
                 End If
 
-                ' True is set once the loop ends, including when every attempt failed.
-                ReadOptionLockInfo = True
+                ' True only when an attempt read the file.
+                ReadOptionLockInfo = BlnLoc_Read
 
             End If
 
@@ -448,6 +455,7 @@ Retry:
                 ClsLoc_File.CreateFolderToFilePath(StrVal_FileName)
             End Using
 
+            Dim BlnLoc_Written As Boolean = False
             Dim BlnLoc_Retry As Boolean = False
             Dim IntLoc_Cn As Integer = 0
 
@@ -466,6 +474,7 @@ Retry:
                                                    ClsVal_LockInfo)
 
                     FsLoc_File.Close()
+                    BlnLoc_Written = True
                 End Using
             Catch ex As Exception
                 IntLoc_Cn = IntLoc_Cn + 1
@@ -481,9 +490,8 @@ Retry:
                 GoTo Retry
             End If
 
-            ' As in WritePgInfo, True means the retry loop finished, not that the file was
-            ' written.
-            WriteOptionLockInfo = True
+            ' As in WritePgInfo, True means an attempt wrote the file.
+            WriteOptionLockInfo = BlnLoc_Written
 
         Catch ex As Exception
             'システムエラーが発生しました。
@@ -635,6 +643,7 @@ Retry:
 
         Catch ex As Exception
             'システムエラーが発生しました。
+            ByteLoc_Buf = Nothing
         End Try
 
         If ByteLoc_Buf Is Nothing Then

@@ -246,6 +246,7 @@ Public Class CYRIBEXCsv
       IntRef_ColMax = IntL_ColMaxL
 
     Catch ex As Exception
+      StrL_ReadData = Nothing
     End Try
 
     Return StrL_ReadData

@@ -114,19 +114,19 @@ Public Class Dialog_RunOption
 
             pnl_RunNo = Nothing
 
-            ' NumericUpDown.Value throws if the stored value is outside Minimum..Maximum. For
-            ' example, a saved count of 0 fails against NUD_Ganma_002's minimum of 1 and skips the
-            ' shape-mode setup below. These assignments run while fsc is Nothing, so the
-            ' ValueChanged handlers do not open a preview.
-            NUD_CreateCLAHE_001.Value = ps_Info.Dbl_CreateCLAHE_clipLimit
-            NUD_CreateCLAHE_002.Value = ps_Info.Dbl_CreateCLAHE_SizeNo
+            ' NumericUpDown.Value throws if the stored value is outside Minimum..Maximum, so each
+            ' stored value is first brought into the control's range. For example, a saved count
+            ' of 0 is shown as NUD_Ganma_002's minimum of 1. These assignments run while fsc is
+            ' Nothing, so the ValueChanged handlers do not open a preview.
+            NUD_CreateCLAHE_001.Value = ClampToRange(NUD_CreateCLAHE_001, CDec(ps_Info.Dbl_CreateCLAHE_clipLimit))
+            NUD_CreateCLAHE_002.Value = ClampToRange(NUD_CreateCLAHE_002, CDec(ps_Info.Dbl_CreateCLAHE_SizeNo))
 
             ' NUD_Ganma001 is hidden and disabled, but it is still loaded here and saved in
             ' OK_Button_Click, so its value is carried through unchanged.
-            NUD_Ganma001.Value = ps_Info.Dbl_GanmaCorrectionValue
-            NUD_Ganma_Min.Value = ps_Info.Dbl_GanmaCorrectionValue_Min
-            NUD_Ganma_Max.Value = ps_Info.Dbl_GanmaCorrectionValue_Max
-            NUD_Ganma_002.Value = ps_Info.Int_GanmaCheck_Count
+            NUD_Ganma001.Value = ClampToRange(NUD_Ganma001, CDec(ps_Info.Dbl_GanmaCorrectionValue))
+            NUD_Ganma_Min.Value = ClampToRange(NUD_Ganma_Min, CDec(ps_Info.Dbl_GanmaCorrectionValue_Min))
+            NUD_Ganma_Max.Value = ClampToRange(NUD_Ganma_Max, CDec(ps_Info.Dbl_GanmaCorrectionValue_Max))
+            NUD_Ganma_002.Value = ClampToRange(NUD_Ganma_002, CDec(ps_Info.Int_GanmaCheck_Count))
 
             With Cmb_CheckContents_MatchShapes
                 .Items.Add(New Zenvavex_Cmb_Item(1, "I1"))
@@ -140,6 +140,10 @@ Public Class Dialog_RunOption
         Catch ex As Exception
         End Try
     End Sub
+
+    Private Shared Function ClampToRange(nud As NumericUpDown, value As Decimal) As Decimal
+        Return Math.Min(Math.Max(value, nud.Minimum), nud.Maximum)
+    End Function
 
     ''' <summary>
     ''' Refreshes the preview only when it is already open; the first preview must come from the

@@ -596,7 +596,7 @@ Public Class FileFolder
         ''' </summary>
         Private Structure SHFILEINFO
             Dim hIcon As IntPtr                    ' : シェル オブジェクトのハンドル。
-            Dim iIcon As IntPtr                ' : アイコンのインデックス。
+            Dim iIcon As Integer                ' : アイコンのインデックス。
             Dim dwAttributes As Integer        ' : オブジェクトの属性。
             <MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, _
               SizeConst:=MAX_PATH)> Public szDisplayName As String   ' : ディスプレイ名(またはパス名)。
@@ -974,7 +974,7 @@ Public Class FileFolder
                 ' Returns "" until File or Create has created the shell object.
                 If Not (ObjCls_Shell Is Nothing) Then
                     ' ファイル名を返す
-                    Name = ObjCls_Shell.ToString
+                    Name = System.IO.Path.GetFileName(Str_File)
                 End If
             Catch ex As Exception
 

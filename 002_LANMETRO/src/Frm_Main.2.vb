@@ -6,7 +6,7 @@ Partial Public Class Frm_Main
     Inherits System.Windows.Forms.Form
 
     Private Sub Frm_Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Any error during loading is swallowed, so the form still opens with whatever state was
+        ' Any error during loading is reported, and the form still opens with whatever state was
         ' set up before the failure.
         Try
             Application.EnableVisualStyles()
@@ -62,13 +62,14 @@ Partial Public Class Frm_Main
                 Init()
                 Init_Control()
             Catch ex As Exception
+                Throw
             Finally
                 ' Layout is resumed in Finally, so it is restored even when Init or Init_Control
                 ' throws.
                 Me.ResumeLayout()
             End Try
         Catch ex As Exception
-
+            CYRIBEXMsgBox(ex.Message, MessageBoxButtons.OK, CstClsStr_SystemName, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, Nothing)
         End Try
     End Sub
 
@@ -123,6 +124,7 @@ Partial Public Class Frm_Main
             '各種フォルダ作成 2019/06/26 End
 
         Catch ex As Exception
+            CYRIBEXMsgBox(ex.Message, MessageBoxButtons.OK, CstClsStr_SystemName, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, Nothing)
         End Try
     End Sub
 

@@ -300,13 +300,25 @@ Partial Public Class Frm_Main
                         Using ClsNSain As New CYRIBEXFile
                             ' The file is opened only if it exists. Other text does nothing.
                             If ClsNSain.IsFile(TmpStr) = True Then
-                                Dim p As New System.Diagnostics.Process
+                                Using p As New System.Diagnostics.Process
                                 p.StartInfo.FileName = TmpStr
                                 ' On .NET 6 UseShellExecute defaults to False. It must be True to
                                 ' open a workbook with its associated program instead of trying to
                                 ' run it as an executable.
                                 p.StartInfo.UseShellExecute = True
-                                p.Start()
+                                Try
+                                    p.Start()
+                                Catch startEx As Exception
+                                    CYRIBEXMsgBox("ファイルを開けませんでした。" & vbCrLf &
+                                                  startEx.Message _
+                                                  , MessageBoxButtons.OK _
+                                                  , CstClsStr_SystemName _
+                                                  , MessageBoxIcon.Error _
+                                                  , MessageBoxDefaultButton.Button1 _
+                                                  , Me _
+                                                  )
+                                End Try
+                                End Using
                             End If
                         End Using
                         Exit Select
@@ -318,7 +330,8 @@ Partial Public Class Frm_Main
                             If ClsNSain.IsFolder(TmpStr) = True Then
                                 ' The folder opens in Explorer only when the text names an
                                 ' existing folder.
-                                System.Diagnostics.Process.Start("EXPLORER.EXE", TmpStr)
+                                Using ep As System.Diagnostics.Process = System.Diagnostics.Process.Start("EXPLORER.EXE", TmpStr)
+                                End Using
                             End If
                         End Using
                         Exit Select

@@ -429,6 +429,7 @@ Partial Public Class Frm_Main
             e.Result = iRes
 
         Catch ex As Exception
+            e.Result = 80001
         End Try
     End Sub
 

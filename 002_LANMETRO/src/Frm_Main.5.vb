@@ -222,7 +222,7 @@ Partial Public Class Frm_Main
     ''' <remarks></remarks>
     Private Function Run_Sub(ByVal sender As Object, ByRef e As DoWorkEventArgs, ByRef Osid_info As OSID_Info) As Integer
         ' Returns 0 on completion, a 100xx code when a file or folder check fails, 80001 on an
-        ' error outside the inner Try, and otherwise the value from checkOSIDFile.
+        ' error, and otherwise the value from checkOSIDFile.
         Dim iResult As Integer = 0
         Try
             Dim File As New CYRIBEXFile
@@ -350,11 +350,11 @@ Partial Public Class Frm_Main
                             Dim AryFolderInfo As New ArrayList
                             For iFile As Integer = 0 To AryFilePath.Length - 1
                                 If IsCheckExit(w, e, Osid_info) Then
-                                    Exit For
+                                    Exit Try
                                 End If
                                 For iExt As Integer = 0 To AryExt.Length - 1
                                     If IsCheckExit(w, e, Osid_info) Then
-                                        Exit For
+                                        Exit Try
                                     End If
                                     ' The path is lowercased, so ".XLSX" matches too. ".xlsx" does
                                     ' not end with ".xls", so each workbook matches one extension,
@@ -392,7 +392,7 @@ Partial Public Class Frm_Main
                             setBackgroundWorkerReportProgress(3, Osid_info)
                             For iList As Integer = 0 To AryFolderInfo.Count - 1
                                 If IsCheckExit(w, e, Osid_info) Then
-                                    Exit For
+                                    Exit Try
                                 End If
                                 Dim FolderInfo As DataFolderInfo = CType(AryFolderInfo(iList), DataFolderInfo)
                                 File.CreateFolder(FolderInfo.Str_PictureFolder)
@@ -423,7 +423,7 @@ Partial Public Class Frm_Main
                 iResult = New CsOSIDLibrary.OSIDmain().checkOSIDFile(Osid_info)
 
             Catch ex As Exception
-
+                iResult = 80001
             Finally
                 If cls_Zenvavex_Excel_OpenXml IsNot Nothing Then
                     cls_Zenvavex_Excel_OpenXml = Nothing
@@ -445,8 +445,8 @@ Partial Public Class Frm_Main
             End Try
 
         Catch ex As Exception
-            ' The inner Catch swallows errors from the run itself, so 80001 only comes from code
-            ' outside the inner Try, such as the sender cast or the Finally block.
+            ' The inner Catch sets 80001 for errors from the run itself, and this one sets it for
+            ' code outside the inner Try, such as the sender cast or the Finally block.
             iResult = 80001
         End Try
         Return iResult

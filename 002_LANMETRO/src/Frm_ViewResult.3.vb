@@ -308,11 +308,15 @@ Partial Public Class Frm_ViewResult
             Case Keys.Down
                 Btn_Right.PerformClick()
             Case Keys.Home
-                IntCls_PicList_SelectIndex = 0
-                PicList(IntCls_PicList_SelectIndex).PerformClick()
+                If PicList.Count > 0 Then
+                    IntCls_PicList_SelectIndex = 0
+                    PicList(IntCls_PicList_SelectIndex).PerformClick()
+                End If
             Case Keys.End
-                IntCls_PicList_SelectIndex = PicList.Count - 1
-                PicList(IntCls_PicList_SelectIndex).PerformClick()
+                If PicList.Count > 0 Then
+                    IntCls_PicList_SelectIndex = PicList.Count - 1
+                    PicList(IntCls_PicList_SelectIndex).PerformClick()
+                End If
 
             Case Keys.PageUp
                 ' SmallChange of the list's scroll bar is used as the number of items to jump. The
@@ -473,6 +477,15 @@ Partial Public Class Frm_ViewResult
                             End If
                         End With
                     Next
+                    'このページにclickする項目がない
+                    If Bln_Seted = False Then
+                        If Int_Page_SelectBeforeIndex > 0 Then
+                            IntCls_PicList_SelectIndex = 0
+                            Btn_Left_Click_Sub()
+                        Else
+                            IntCls_PicList_SelectIndex = IntCls_PicList_SelectIndex + 1
+                        End If
+                    End If
                 End If
 
             End If

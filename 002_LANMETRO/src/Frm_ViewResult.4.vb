@@ -197,11 +197,6 @@ Partial Public Class Frm_ViewResult
                                     With P_ListAll.Controls
                                         Dim it = CType(.Item(.Count - 1), Zenvavex_Us_ListItem)   '最後に追加されているItem
                                         HeightItem = it.Height
-                                        ' Top is taken before the rows below move up. After the
-                                        ' shift by one row height, the last remaining row ends
-                                        ' exactly here, so the new row sits directly under it with
-                                        ' no gap.
-                                        Lob_AddOneListItem_Arg.Int_Top = it.Top + it.Height
                                         Lob_AddOneListItem_Arg.csv_Source_info = List_Csv.Item(List_csv_ItemIndex)
                                         ' Row number is page index times page size plus row
                                         ' position. For example, page 2 with 10 rows per page and
@@ -217,6 +212,10 @@ Partial Public Class Frm_ViewResult
                                             Zenvavex_Us_ListItemIn = CType(.Item(cnt), Zenvavex_Us_ListItem)
                                             Zenvavex_Us_ListItemIn.Top -= HeightItem
                                         Next
+                                        ' Top is taken after the rows below move up, so the new
+                                        ' row sits directly under the last remaining row with no
+                                        ' gap.
+                                        Lob_AddOneListItem_Arg.Int_Top = it.Top + it.Height
 
                                         '----------------
                                         'リスト追加
@@ -296,6 +295,8 @@ Partial Public Class Frm_ViewResult
                                 ' typed.
                                 bmp_philip.Save(.FileName, ImageFormat.Jpeg)
                             Catch ex As Exception
+                                CYRIBEXMsgBox("画像の保存に失敗しました。" & vbCrLf &
+                                              ex.Message, MessageBoxButtons.OK, CstClsStr_SystemName, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, Nothing)
                             Finally
                                 Btn_ScreenShot.Visible = True
                                 Lbl_Value.Visible = True
@@ -519,6 +520,8 @@ Partial Public Class Frm_ViewResult
                 Else
                     ListBtn.Dispose()
                 End If
+            Else
+                ListBtn.Dispose()
             End If
         Catch ex As Exception
         Finally

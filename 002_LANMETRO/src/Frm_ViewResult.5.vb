@@ -80,6 +80,7 @@ Partial Public Class Frm_ViewResult
             Else
                 List_Csv.Clear()
             End If
+            Str_NowViewFilePath = ""
 
             If BlnCls_DataRead_Stop Then
                 Exit Sub
@@ -161,7 +162,6 @@ Partial Public Class Frm_ViewResult
             '表示情報読込み
             Dim strParentFolder As String = zenvavexFile.GetFolderPath(sCSvFilePath, True)
             strParentFolder = strParentFolder & "調査結果表示.xml"
-            Str_NowViewFilePath = strParentFolder
 
             'CSVから読込したデータを類似度でソート
             List_Csv.Sort(AddressOf CompareByMatchShapes)
@@ -196,6 +196,7 @@ Partial Public Class Frm_ViewResult
                 ' Called only with at least one entry because changeFilePath reads List_Csv(0).
                 changeFilePath(sCSvFilePath)
             End If
+            Str_NowViewFilePath = strParentFolder
 
             If BlnCls_DataRead_Stop Then
                 Exit Sub

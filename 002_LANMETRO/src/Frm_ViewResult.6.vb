@@ -134,13 +134,19 @@ Partial Public Class Frm_ViewResult
 
     ''' <summary>
     ''' The prompt shows the range 2-256 and pre-fills the current threshold. Whatever text comes
-    ''' back goes to ConvertInt32, including the empty string InputBox returns on Cancel.
+    ''' back goes to ConvertInt32 unless it is the empty string InputBox returns on Cancel, and
+    ''' only a value within 2-256 replaces the stored threshold.
     ''' </summary>
     Private Sub HistgramLevelToolStripMenuItem_2_Click(sender As Object, e As EventArgs) Handles HistgramLevelToolStripMenuItem_2.Click
         If True Then
             Dim StrLoc_Value As String
             StrLoc_Value = InputBox("2-256", "ヒストグラムの閾値", Int_HistgramLevel.ToString)
-            Int_HistgramLevel = ConvertInt32(StrLoc_Value)
+            If StrLoc_Value <> "" Then
+                Dim IntLoc_Value As Integer = ConvertInt32(StrLoc_Value)
+                If IntLoc_Value >= 2 AndAlso IntLoc_Value <= 256 Then
+                    Int_HistgramLevel = IntLoc_Value
+                End If
+            End If
         End If
     End Sub
 

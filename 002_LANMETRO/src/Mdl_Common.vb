@@ -127,9 +127,9 @@ Module Mdl_Common
     Public Sub PaintMenuUnderLine(ByRef ClsRef_MenuStrip As MenuStrip, ByRef e As PaintEventArgs)
 
         Try
-            ' The rectangle is the clip area of this paint pass, so the line runs along the bottom
-            ' of the region being repainted.
-            Dim Rect As Rectangle = e.ClipRectangle
+            ' The rectangle is the whole client area of the menu strip, so the line spans the whole
+            ' strip and not only the region being repainted.
+            Dim Rect As Rectangle = ClsRef_MenuStrip.ClientRectangle
             Dim BorderWeight As Integer = 1
             ' Each of R, G and B is lowered by this amount and clamped at 0, so the line is darker
             ' than the menu background. For example, a back color of 240,240,240 gives

@@ -228,7 +228,7 @@ Public Module Mdl_Main
                                                             ' Reads the clipboard straight after CopyPicture, so
                                                             ' this relies on nothing else changing the clipboard
                                                             ' in between.
-                                                            Img = GetClipboardImage()
+                                                            Img = GetClipboardImageOnSta()
                                                             If Img IsNot Nothing Then
                                                                 ' The image is rescaled to the shape's Width and
                                                                 ' Height, taken as pixel sizes. The Single values
@@ -262,6 +262,7 @@ Public Module Mdl_Main
                                                             Else
                                                                 bRetry = False
                                                             End If
+                                                            If Img IsNot Nothing Then Img.Dispose()
                                                             Img = Nothing
 
                                                         Catch ex As Exception
@@ -271,6 +272,15 @@ Public Module Mdl_Main
                                                             ' リトライ回数チェック
                                                             If iRetryCount > IntPub_FileReadWriteRetryCount Then
                                                                 bRetry = False
+                                                            End If
+                                                        Finally
+                                                            If bmp IsNot Nothing Then
+                                                                bmp.Dispose()
+                                                                bmp = Nothing
+                                                            End If
+                                                            If Img IsNot Nothing Then
+                                                                Img.Dispose()
+                                                                Img = Nothing
                                                             End If
                                                         End Try
                                                     Loop While bRetry
@@ -469,7 +479,7 @@ Public Module Mdl_Main
                     Dim hEMF As IntPtr = GetClipboardData(CF_ENHMETAFILE)
 
                     If hEMF.Equals(IntPtr.Zero) = False Then
-                        Dim EMF As New System.Drawing.Imaging.Metafile(hEMF, True)
+                        Using EMF As New System.Drawing.Imaging.Metafile(hEMF, False)
                         Dim s As New System.IO.MemoryStream
                         ' Renders the metafile to JPEG in memory so callers get a raster image.
                         ' The stream stays open because an image made by FromStream needs its
@@ -477,6 +487,7 @@ Public Module Mdl_Main
                         EMF.Save(s, System.Drawing.Imaging.ImageFormat.Jpeg)
                         'MemoryStream から Bitmap を作成する
                         GetClipboardMetafile = System.Drawing.Image.FromStream(s)
+                        End Using
                     End If
                 End If
             Finally
@@ -500,6 +511,27 @@ Public Module Mdl_Main
                 GetClipboardImage = GetClipboardMetafile()
             End If
         End If
+    End Function
+
+    ' STAスレッド上でクリップボードから画像を取得する
+    Private Function GetClipboardImageOnSta() As System.Drawing.Image
+        If System.Threading.Thread.CurrentThread.GetApartmentState() = System.Threading.ApartmentState.STA Then
+            Return GetClipboardImage()
+        End If
+        Dim result As System.Drawing.Image = Nothing
+        Dim err As Exception = Nothing
+        Dim t As New System.Threading.Thread(Sub()
+                                                 Try
+                                                     result = GetClipboardImage()
+                                                 Catch ex As Exception
+                                                     err = ex
+                                                 End Try
+                                             End Sub)
+        t.SetApartmentState(System.Threading.ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If err IsNot Nothing Then Throw err
+        Return result
     End Function
     ' DIB形式のデータを取得する
     Private Function GetClipboardBitmap() As System.Drawing.Image

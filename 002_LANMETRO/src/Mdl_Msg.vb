@@ -180,11 +180,11 @@ Module Mdl_Msg
     ''' Parameters match the first CYRIBEXMsgBox overload in order, without Val_Ctrl, and must stay
     ''' in step with it.
     ''' </summary>
-    Delegate Sub SetMsgBox_Invoke(Prompt As Object, _
+    Delegate Function SetMsgBox_Invoke(Prompt As Object, _
                                   Buttons As MessageBoxButtons, _
                                   Title As Object, _
                                   IconNo As MessageBoxIcon, _
                                   DefaultButton As MessageBoxDefaultButton, _
-                                  W_onwer As System.Windows.Forms.IWin32Window)
+                                  W_onwer As System.Windows.Forms.IWin32Window) As DialogResult
 
 End Module

@@ -286,6 +286,7 @@ Module Mdl_Search
          Dim BlnLcl_BrakFlg As Boolean
          Dim IntLcl_LoopStartPoint As Integer 'チェックループの開始位置
          Dim IntLcl_ChkTmp As Integer
+         Dim IntLcl_MatchStart As Integer
 
          ' Replace does not rescan its own output, so "a***b" becomes "a**b" after one pass. The
          ' loop repeats until the length stops changing.
@@ -328,16 +329,17 @@ Module Mdl_Search
 
          End If
 
-         IntLcl_LoopStartPoint = 0
+         IntLcl_LoopStartPoint = IntVal_SearchStartPoint
          BlnLcl_BrakFlg = False
 
          '検索
          Do
             Dim BlnLcl_SuccessFlg As Boolean = True
             IntLcl_LoopPoint = IntLcl_LoopStartPoint
+            IntLcl_MatchStart = IntLcl_LoopPoint
 
             '最大値の場合、抜ける
-            If IntLcl_LoopStartPoint > StrLcl_SearchArray.Length - 1 Then
+            If IntLcl_LoopStartPoint > IntLcl_Length - 1 Then
                Exit Do
             End If
 
@@ -387,6 +389,10 @@ Module Mdl_Search
                         Exit For
                      End If
 
+                     If IntLcl_Loop1 = 0 Then
+                        IntLcl_MatchStart = IntLcl_CompPoint
+                     End If
+
                      ' The next part is looked for after the end of this one, so parts never
                      ' overlap. If "ab" is found at 2, the next part is searched from 4.
                      IntLcl_LoopPoint = IntLcl_CompPoint + StrLcl_SearchArray(IntLcl_Loop1).Length
@@ -398,6 +404,8 @@ Module Mdl_Search
             If BlnLcl_SuccessFlg = True Then
 
                BlnRtn_Reslt = True
+               IntRef_StartPoint = IntLcl_MatchStart
+               IntRef_EndPoint = IntLcl_LoopPoint
 
                Exit Do
             End If
@@ -464,6 +472,7 @@ Module Mdl_Search
          Dim BlnLcl_BrakFlg As Boolean
          Dim IntLcl_LoopStartPoint As Integer 'チェックループの開始位置
          Dim IntLcl_ChkTmp As Integer
+         Dim IntLcl_MatchStart As Integer
 
          'もしかしたら、【aaaaaaa**bbbbbbb】が入ってくる可能性があるためコメント
          Do
@@ -513,16 +522,17 @@ Module Mdl_Search
 
          End If
 
-         IntLcl_LoopStartPoint = 0
+         IntLcl_LoopStartPoint = IntVal_SearchStartPoint
          BlnLcl_BrakFlg = False
 
          '検索
          Do
             Dim BlnLcl_SuccessFlg As Boolean = True
             IntLcl_LoopPoint = IntLcl_LoopStartPoint
+            IntLcl_MatchStart = IntLcl_LoopPoint
 
             '最大値の場合、抜ける
-            If IntLcl_LoopStartPoint > StrLcl_SearchArray.Length - 1 Then
+            If IntLcl_LoopStartPoint > IntLcl_Length - 1 Then
                Exit Do
             End If
 
@@ -565,6 +575,10 @@ Module Mdl_Search
                         Exit For
                      End If
 
+                     If IntLcl_Loop1 = 0 Then
+                        IntLcl_MatchStart = IntLcl_CompPoint
+                     End If
+
                      IntLcl_LoopPoint = IntLcl_CompPoint + StrLcl_SearchArray(IntLcl_Loop1).Length
 
                End Select
@@ -574,6 +588,8 @@ Module Mdl_Search
             If BlnLcl_SuccessFlg = True Then
 
                BlnRtn_Reslt = True
+               IntRef_StartPoint = IntLcl_MatchStart
+               IntRef_EndPoint = IntLcl_LoopPoint
 
                Exit Do
             End If

@@ -35,7 +35,7 @@ Module Mdl_Sort
 
     ''' <summary>
     ''' FileName and FullPathName compare text only. The _FileSize styles bring in the length only
-    ''' when the text compares lower (left scan) or higher (right scan). FileSize compares length
+    ''' when the text compares equal. FileSize compares length
     ''' alone.
     ''' </summary>
     Enum NSD_FILE_SEARCH_SORT_STYLE
@@ -400,10 +400,9 @@ Module Mdl_Sort
                         StrMdl_String1(IntL_R) = StrMdl_String1(IntL_L).ToString
                         StrMdl_String1(IntL_L) = StrL_Temp
 
-                        ' String2 is swapped with .ToString, so a Nothing there also throws and
-                        ' ends this range's sort.
-                        StrL_Temp = StrMdl_String2(IntL_R).ToString
-                        StrMdl_String2(IntL_R) = StrMdl_String2(IntL_L).ToString
+                        ' String2 is swapped as stored, so a Nothing there moves with its row.
+                        StrL_Temp = StrMdl_String2(IntL_R)
+                        StrMdl_String2(IntL_R) = StrMdl_String2(IntL_L)
                         StrMdl_String2(IntL_L) = StrL_Temp
 
                         IntL_L += 1
@@ -508,20 +507,20 @@ Module Mdl_Sort
 
                         ' The same index pair is swapped in all five arrays so that rows stay
                         ' aligned.
-                        StrL_Temp = StrMdl_String2(IntL_R).ToString
-                        StrMdl_String2(IntL_R) = StrMdl_String2(IntL_L).ToString
+                        StrL_Temp = StrMdl_String2(IntL_R)
+                        StrMdl_String2(IntL_R) = StrMdl_String2(IntL_L)
                         StrMdl_String2(IntL_L) = StrL_Temp
 
-                        StrL_Temp = StrMdl_String3(IntL_R).ToString
-                        StrMdl_String3(IntL_R) = StrMdl_String3(IntL_L).ToString
+                        StrL_Temp = StrMdl_String3(IntL_R)
+                        StrMdl_String3(IntL_R) = StrMdl_String3(IntL_L)
                         StrMdl_String3(IntL_L) = StrL_Temp
 
-                        StrL_Temp = StrMdl_String4(IntL_R).ToString
-                        StrMdl_String4(IntL_R) = StrMdl_String4(IntL_L).ToString
+                        StrL_Temp = StrMdl_String4(IntL_R)
+                        StrMdl_String4(IntL_R) = StrMdl_String4(IntL_L)
                         StrMdl_String4(IntL_L) = StrL_Temp
 
-                        StrL_Temp = StrMdl_String5(IntL_R).ToString
-                        StrMdl_String5(IntL_R) = StrMdl_String5(IntL_L).ToString
+                        StrL_Temp = StrMdl_String5(IntL_R)
+                        StrMdl_String5(IntL_R) = StrMdl_String5(IntL_L)
                         StrMdl_String5(IntL_L) = StrL_Temp
                         IntL_L += 1
                         IntL_R -= 1
@@ -790,13 +789,12 @@ Module Mdl_Sort
                                     IntL_Sort = String.Compare(ClsMdl_FileInfo(IntL_L).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                    IntL_Sort = String.Compare(ClsMdl_FileInfo(IntL_L).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType)
+                                    IntL_Sort = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_L).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))
 
-                                    ' The length is consulted only when the name compares lower.
-                                    ' For example, name "a" against key "b" with 200 bytes against
-                                    ' 100 gives 1, and the left scan stops. Equal names give 0 and
-                                    ' also stop.
-                                    If IntL_Sort < 0 Then
+                                    ' The length is consulted only when the names are equal.
+                                    ' A smaller length gives -1 and the scan moves on; otherwise
+                                    ' it gives 1 and the left scan stops.
+                                    If IntL_Sort = 0 Then
                                         If ClsMdl_FileInfo(IntL_L).Length < F_KeyFileInfo.Length Then
                                             IntL_Sort = -1
                                         Else
@@ -805,9 +803,9 @@ Module Mdl_Sort
                                     End If
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                    IntL_Sort = String.Compare(ClsMdl_FileInfo(IntL_L).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
+                                    IntL_Sort = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_L).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType))
 
-                                    If IntL_Sort < 0 Then
+                                    If IntL_Sort = 0 Then
                                         If ClsMdl_FileInfo(IntL_L).Length < F_KeyFileInfo.Length Then
                                             IntL_Sort = -1
                                         Else
@@ -834,6 +832,7 @@ Module Mdl_Sort
                             End If
 
                         Catch ex As Exception
+                            Exit Do
                         End Try
 
                     Loop
@@ -850,12 +849,12 @@ Module Mdl_Sort
                                     IntL_SortR = String.Compare(ClsMdl_FileInfo(IntL_R).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                    IntL_SortR = String.Compare(ClsMdl_FileInfo(IntL_R).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType)
+                                    IntL_SortR = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_R).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))
 
-                                    ' Mirror of the left scan. The right index moves down only
-                                    ' when the name compares higher and the length is also larger.
+                                    ' Mirror of the left scan. When the names are equal, the right
+                                    ' index moves down only when the length is larger.
                                     ' Otherwise the scan stops.
-                                    If IntL_SortR > 0 Then
+                                    If IntL_SortR = 0 Then
                                         If ClsMdl_FileInfo(IntL_R).Length > F_KeyFileInfo.Length Then
                                             IntL_SortR = 1
                                         Else
@@ -864,9 +863,9 @@ Module Mdl_Sort
                                     End If
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                    IntL_SortR = String.Compare(ClsMdl_FileInfo(IntL_R).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
+                                    IntL_SortR = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_R).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType))
 
-                                    If IntL_SortR > 0 Then
+                                    If IntL_SortR = 0 Then
                                         If ClsMdl_FileInfo(IntL_R).Length > F_KeyFileInfo.Length Then
                                             IntL_SortR = 1
                                         Else
@@ -890,6 +889,7 @@ Module Mdl_Sort
                             End If
 
                         Catch ex As Exception
+                            Exit Do
                         End Try
                     Loop
 

@@ -52,7 +52,7 @@ Module Mdl_SystemMain
 
                 Dim ListFileList As ArrayList = New ArrayList
                 ' The search reports its progress through the three callbacks. If it does not
-                ' start, the stop request is set and the wait loop below ends at once.
+                ' start, the stop request is set and this returns False at once.
                 BlnCls_SearchStartFlag = CBool(Cls_CYRIBEXFile.GetFileList(StrVal_Folder, "*.CYRIBEX", True,
                                                 IntCls_EventVal_GetFileListOneAdd,
                                                 IntCls_EventVal_GetFileListOneFolderEnd,
@@ -60,6 +60,7 @@ Module Mdl_SystemMain
                 If BlnCls_SearchStartFlag = False Then
                     Cls_CYRIBEXFile.StopGetFileList = True
                     BlnCls_SearchStartFlag = False
+                    Exit Try
                 End If
                 ' Pumps window messages while the search runs so the form stays responsive and the
                 ' callbacks can run before this returns.

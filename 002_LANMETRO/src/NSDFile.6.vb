@@ -150,8 +150,7 @@ Partial Public Class CYRIBEXFile
                             End If
                             ' DirectoryInfo.Delete with no arguments removes only an empty folder,
                             ' so this relies on the folder's contents already being deleted.
-                            ' Otherwise it throws, and the Catch drops the error without changing
-                            ' the end style.
+                            ' Otherwise it throws, and the Catch sets the end style to ErrStop.
                             DI.Delete()
                         End If
 
@@ -162,6 +161,7 @@ Partial Public Class CYRIBEXFile
                     Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.UserStop
                 End If
             Catch ex As Exception
+                Me.IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.ErrStop
             End Try
         End Sub
 
@@ -481,7 +481,7 @@ Partial Public Class CYRIBEXFile
                                 Case Else 'Case 0
                             End Select
                             ' Bufferの終わりが改行コードかチェックして残りバイト数を算出
-                            If IntTempReadSize >= ByRetArray.Length Then ' サイズ以上読み込みした場合
+                            If IntTempReadSize + AddSize >= ByRetArray.Length Then ' サイズ以上読み込みした場合
                                 AddSize = 0
                                 Select Case ByRetArray.Length ' 改行コードサイズ
                                     Case 1 ' 1バイト

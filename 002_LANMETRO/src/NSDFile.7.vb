@@ -739,7 +739,8 @@ Partial Public Class CYRIBEXFile
                                                     Exit Do
                                                 End If
 
-                                                If ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(0) Then
+                                                ' A newline that ends the file closes the last line and is not counted.
+                                                If ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(0) AndAlso LngTmp_WriteStartPos <> LngTmp_ByteDataEnd Then
                                                     LngTmp_CutLineCountVal = LngTmp_CutLineCountVal - 1
                                                     LngTmp_ReadLineCount = LngTmp_ReadLineCount + 1
                                                     ' Records the cut point just after each newline
@@ -781,7 +782,8 @@ Partial Public Class CYRIBEXFile
                                                 End If
 
                                                 If ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer - 1) = ByteAryTmp_newline_tmp(0) AndAlso _
-                                                    ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(1) Then
+                                                    ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(1) AndAlso _
+                                                    LngTmp_WriteStartPos <> LngTmp_ByteDataEnd Then
 
                                                     LngTmp_CutLineCountVal = LngTmp_CutLineCountVal - 1
                                                     LngTmp_ReadLineCount = LngTmp_ReadLineCount + 1
@@ -823,7 +825,8 @@ Partial Public Class CYRIBEXFile
                                                 If ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer - 3) = ByteAryTmp_newline_tmp(0) AndAlso _
                                                 ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer - 2) = ByteAryTmp_newline_tmp(1) AndAlso _
                                                 ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer - 1) = ByteAryTmp_newline_tmp(2) AndAlso _
-                                                ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(3) Then
+                                                ByteAryTmp_ByteData_O(LngTmp_ByteData_Pointer) = ByteAryTmp_newline_tmp(3) AndAlso _
+                                                LngTmp_WriteStartPos <> LngTmp_ByteDataEnd Then
 
                                                     LngTmp_CutLineCountVal = LngTmp_CutLineCountVal - 1
                                                     LngTmp_ReadLineCount = LngTmp_ReadLineCount + 1
@@ -1469,11 +1472,12 @@ Partial Public Class CYRIBEXFile
                                     '1度の処理 read read container
                                     Dim IntTmp_OneReadSize As Integer = 0
                                     IntTmp_OneReadSize = IntVal_OneReadBufferSize
-                                    ' The chunk size is capped at the file length minus the BOM
-                                    ' count.
-                                    If IntTmp_OneReadSize > LngTmp_FileLength - IntTmp_BOMcount Then
+                                    ' The chunk size is capped at the file length minus the
+                                    ' file's own BOM, if it has one.
+                                    Dim IntTmp_MoveStartPos As Integer = If(BlnTmp_Fband_stOK, IntTmp_BOMcount, 0)
+                                    If IntTmp_OneReadSize > LngTmp_FileLength - IntTmp_MoveStartPos Then
                                         '0 end
-                                        IntTmp_OneReadSize = LngTmp_FileLength - IntTmp_BOMcount
+                                        IntTmp_OneReadSize = LngTmp_FileLength - IntTmp_MoveStartPos
                                     End If
 
                                     ' The first chunk is the last one in the file. Its destination
@@ -1515,13 +1519,13 @@ Partial Public Class CYRIBEXFile
                                         End If
 
                                         ' The last, shorter chunk: its size becomes the bytes left
-                                        ' before the current start, and both offsets are
+                                        ' between any BOM and the current start, and both offsets are
                                         ' recomputed from that.
-                                        If LngTmp_ReadWriteStartPos - IntTmp_OneReadSize < 0 Then
+                                        If LngTmp_ReadWriteStartPos - IntTmp_OneReadSize < IntTmp_MoveStartPos Then
                                             '0 end
-                                            IntTmp_OneReadSize = LngTmp_ReadWriteStartPos
-                                            LngTmp_ReadWriteStartPos = IntTmp_BOMcount
-                                            LngTmp_ReadWriteLastPos = LngTmp_ReadWriteLastPos - (IntTmp_OneReadSize - IntTmp_BOMcount)
+                                            IntTmp_OneReadSize = LngTmp_ReadWriteStartPos - IntTmp_MoveStartPos
+                                            LngTmp_ReadWriteStartPos = IntTmp_MoveStartPos
+                                            LngTmp_ReadWriteLastPos = LngTmp_ReadWriteLastPos - IntTmp_OneReadSize
                                         Else
                                             'set LngTmp_ReadStartPos
                                             LngTmp_ReadWriteStartPos = LngTmp_ReadWriteStartPos - IntTmp_OneReadSize

@@ -114,7 +114,7 @@ Partial Public Class CYRIBEXFile
         Try
             ' Case-insensitive prefix match. "C:\Data\x.txt" with root "c:\data\" gives "x.txt". A
             ' root without a trailing separator leaves "\x.txt".
-            If Not String.IsNullOrEmpty(StrVal_RootPath) AndAlso Not String.IsNullOrEmpty(StrLoc_Path) AndAlso StrLoc_Path.ToUpper().StartsWith(StrVal_RootPath.ToUpper()) Then
+            If Not String.IsNullOrEmpty(StrVal_RootPath) AndAlso Not String.IsNullOrEmpty(StrLoc_Path) AndAlso StrLoc_Path.ToUpper().StartsWith(StrVal_RootPath.ToUpper()) AndAlso (StrVal_RootPath.EndsWith(Path.DirectorySeparatorChar) OrElse StrLoc_Path.Length = StrVal_RootPath.Length OrElse StrLoc_Path(StrVal_RootPath.Length) = Path.DirectorySeparatorChar) Then
                 StrLoc_Path = StrLoc_Path.Substring(StrVal_RootPath.Length)
             End If
         Catch ex As Exception

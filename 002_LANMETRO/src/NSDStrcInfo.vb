@@ -75,7 +75,7 @@ Public Class CYRIBEXStrcInfo
     ''' <remarks>将指定数据文件元素结构包含的所有字段的字节长度累加，求和。</remarks>
     Friend Function GetFileOneDataSize(Val_Obj As Object) As Integer
         ' Sums the byte sizes of the public fields of Val_Obj. Nothing gives 0. If an exception
-        ' occurs, the sum gathered before it is returned.
+        ' occurs, it is passed on to the caller.
         Dim mDataSize As Integer = 0  '文件记录的字节长度的累加值
         Try
             If Val_Obj IsNot Nothing Then
@@ -153,9 +153,9 @@ Public Class CYRIBEXStrcInfo
                                 Case "BOOLEAN"
                                     mOneDataSize = Marshal.SizeOf(Of Boolean)(0)
                                 Case "DATE"
-                                    mOneDataSize = Marshal.SizeOf(Of Date)(Now)
+                                    mOneDataSize = 8
                                 Case "DATETIME"
-                                    mOneDataSize = Marshal.SizeOf(Of Date)(Now)
+                                    mOneDataSize = 8
                                 Case "DECIMAL"
                                     mOneDataSize = Marshal.SizeOf(Of Decimal)(0)
                                 Case "INT16"
@@ -177,21 +177,27 @@ Public Class CYRIBEXStrcInfo
                                 Case Else
                                     ' Reached only by System types not listed above. Their current
                                     ' value is measured field by field, and a Nothing value adds
-                                    ' 0.
-                                    mOneDataSize = GetFileOneDataSize(Val_OneField.GetValue(Val_Obj))
+                                    ' 0. An enum whose name prefix names no listed type counts
+                                    ' the size of its underlying type.
+                                    If Val_OneField.FieldType.IsEnum Then
+                                        mOneDataSize = Marshal.SizeOf([Enum].GetUnderlyingType(Val_OneField.FieldType))
+                                    Else
+                                        mOneDataSize = GetFileOneDataSize(Val_OneField.GetValue(Val_Obj))
+                                    End If
                             End Select
                         Loop While mGetEnumFlag
                         '如果字段是数组则添加上数组大小
                         Dim mVBFAA As VBFixedArrayAttribute = Attribute.GetCustomAttribute(Val_OneField, GetType(VBFixedArrayAttribute))
                         ' The size of one element is multiplied by the VBFixedArray element count.
                         ' For example, Int32 with VBFixedArray(9) gives 4 × 10 = 40. An overflow
-                        ' here ends the loop through the Catch, and the partial sum is returned.
+                        ' here is passed on to the caller.
                         If mVBFAA IsNot Nothing Then mOneDataSize *= mVBFAA.Length
                     End If
                     mDataSize += mOneDataSize
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
         ' Types outside the System namespace never reach the Select above and add 0.
         Return mDataSize
@@ -384,7 +390,7 @@ Public Class CYRIBEXStrcInfo
                             Dim mDate As Date = Now '日起与当前日期一样
                             Select Case IntVal_FieldSize
                                 Case NSD_Field_Size_Style.FieldSize
-                                    mLen = Marshal.SizeOf(Of Date)(mDate)
+                                    mLen = 8
                                 Case NSD_Field_Size_Style.DataSize
                                     '“日期”和“日期时间”的数据域是同一个值
                                     mDataMaxStr = "9999/99/99"
@@ -395,8 +401,7 @@ Public Class CYRIBEXStrcInfo
                             Dim mDatetime As Date = Now '日期与当前日期一样
                             Select Case IntVal_FieldSize
                                 Case NSD_Field_Size_Style.FieldSize
-                                    ' Fixed at 8 bytes instead of being measured through
-                                    ' Marshal.SizeOf as DATE is.
+                                    ' Fixed at 8 bytes, as DATE is.
                                     mLen = 8
                                 Case NSD_Field_Size_Style.DataSize
                                     '“日期”和“日期时间”的数据域是同一个值
@@ -484,7 +489,13 @@ Public Class CYRIBEXStrcInfo
                                     mLen = Marshal.SizeOf(Of IntPtr)(mIntPtr)
                                 Case NSD_Field_Size_Style.DataSize
                                     'IntPtr为32位整数或64位整数过方法IntPtr.Size判断
-                                    mLen = IntPtr.Size
+                                    If IntPtr.Size = 4 Then
+                                        mDataMaxStr = Int32.MaxValue.ToString
+                                        mDataMinStr = Int32.MinValue.ToString
+                                    Else
+                                        mDataMaxStr = Int64.MaxValue.ToString
+                                        mDataMinStr = Int64.MinValue.ToString
+                                    End If
                             End Select
                         Case "UINTPTR"
                             IntRef_DataStyle = STYLE_UINTPTR
@@ -494,7 +505,13 @@ Public Class CYRIBEXStrcInfo
                                     mLen = Marshal.SizeOf(Of UIntPtr)(mUIntPtr)
                                 Case NSD_Field_Size_Style.DataSize
                                     'UIntPtr为32位整数或64位整数过方法UIntPtr.Size判断
-                                    mLen = UIntPtr.Size
+                                    If UIntPtr.Size = 4 Then
+                                        mDataMaxStr = UInt32.MaxValue.ToString
+                                        mDataMinStr = UInt32.MinValue.ToString
+                                    Else
+                                        mDataMaxStr = UInt64.MaxValue.ToString
+                                        mDataMinStr = UInt64.MinValue.ToString
+                                    End If
                             End Select
                         Case Else
                             IntRef_DataStyle = STYLE_OBJECT '如果未知才赋值为空

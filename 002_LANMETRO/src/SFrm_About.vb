@@ -429,14 +429,15 @@ Public Class SFrm_About
     '
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Try
-            Dim _Prc As New System.Diagnostics.Process()
-            With _Prc.StartInfo
-                ' The label text itself is opened through the shell, so changing the text changes
-                ' the target.
-                .FileName = DirectCast(sender, Windows.Forms.LinkLabel).Text
-                .UseShellExecute = True
-            End With
-            _Prc.Start()
+            Using _Prc As New System.Diagnostics.Process()
+                With _Prc.StartInfo
+                    ' The label text itself is opened through the shell, so changing the text changes
+                    ' the target.
+                    .FileName = DirectCast(sender, Windows.Forms.LinkLabel).Text
+                    .UseShellExecute = True
+                End With
+                _Prc.Start()
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -446,14 +447,15 @@ Public Class SFrm_About
     '
     Private Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
         Try
-            Dim _Prc As New System.Diagnostics.Process()
-            With _Prc.StartInfo
-                ' The "mailto:" prefix makes the shell open the default mail client instead of
-                ' treating the address as a file.
-                .FileName = "mailto:" & DirectCast(sender, Windows.Forms.LinkLabel).Text
-                .UseShellExecute = True
-            End With
-            _Prc.Start()
+            Using _Prc As New System.Diagnostics.Process()
+                With _Prc.StartInfo
+                    ' The "mailto:" prefix makes the shell open the default mail client instead of
+                    ' treating the address as a file.
+                    .FileName = "mailto:" & DirectCast(sender, Windows.Forms.LinkLabel).Text
+                    .UseShellExecute = True
+                End With
+                _Prc.Start()
+            End Using
         Catch ex As Exception
         End Try
     End Sub

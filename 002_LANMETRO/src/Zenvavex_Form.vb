@@ -93,6 +93,13 @@ Public Class Zenvavex_Form
         If IntL_LimitTEndFT > zenvavexWindowState.Top Then
           BoolL_OutOfArea = True
         End If
+        '右下端座標チェック
+        If IntL_LimitLEndRB <= zenvavexWindowState.Left Then
+          BoolL_OutOfArea = True
+        End If
+        If IntL_LimitTEndRB <= zenvavexWindowState.Top Then
+          BoolL_OutOfArea = True
+        End If
 
       End If
 

@@ -613,7 +613,8 @@ Partial Public Class Frm_ViewResult
                                 P_ListAll.Controls.RemoveAt(IntVal_Index)
                         End Select
 
-                        Tmp.Dispose()
+                        ' Dispose also takes the control off P_ListAll, so it runs once, after both removals.
+                        If i = 1 Then Tmp.Dispose()
                         Tmp = Nothing
                     End If
 

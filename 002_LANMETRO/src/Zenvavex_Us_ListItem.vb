@@ -151,6 +151,7 @@ Public Class Zenvavex_Us_ListItem
         ' After Dispose, PicturePath throws NullReferenceException and setImage falls back to the
         ' bitmaps alone.
         sPic_path = Nothing
+        MyBase.Dispose()
     End Sub
 
     Public Function IsPictureNull() As Boolean
@@ -236,6 +237,7 @@ Public Class Zenvavex_Us_ListItem
             Dim disposeFlag As Boolean = False
             Dim RetryCnt As Integer = 0
             Dim bmp As Bitmap = Nothing
+            Dim center As Boolean = False
             ' The loop repeats only while GetImage returns Nothing. A read that throws counts the
             ' same as one that returns Nothing.
             Do
@@ -246,7 +248,7 @@ Public Class Zenvavex_Us_ListItem
                         ' When sMag is 1 the image is centred unscaled instead of zoomed. SizeMode
                         ' is never set back to Zoom afterwards.
                         If sMag = 1 Then
-                            PicBox.SizeMode = PictureBoxSizeMode.CenterImage
+                            center = True
                         End If
                         bmp.MakeTransparent(Color.Transparent)
                     End If
@@ -267,7 +269,7 @@ Public Class Zenvavex_Us_ListItem
 
 
             ' If every attempt fails, bmp is Nothing and the box is cleared.
-            PicBox.Image = bmp
+            setPicImage(PicBox, bmp, center)
 
 
         Catch ex As Exception
@@ -289,13 +291,10 @@ Public Class Zenvavex_Us_ListItem
             Dim newBmp As Bitmap = Osid.GetImage(Bmp, PicBox.Width, PicBox.Height, sMag, iWidth, iHeight)
             ' This check runs even when newBmp is Nothing, so an empty box can still switch to
             ' CenterImage.
-            If sMag = 1 Then
-                PicBox.SizeMode = PictureBoxSizeMode.CenterImage
-            End If
             If Not newBmp Is Nothing Then
                 newBmp.MakeTransparent(Color.Transparent)
             End If
-            PicBox.Image = newBmp
+            setPicImage(PicBox, newBmp, sMag = 1)
 
         Catch ex As Exception
         End Try
@@ -303,6 +302,23 @@ Public Class Zenvavex_Us_ListItem
         If Not Osid Is Nothing Then
             Osid.Dispose()
             Osid = Nothing
+        End If
+    End Sub
+
+    Private Delegate Sub SetPicImageDelegate(ByVal PicBox As PictureBox, ByVal img As Drawing.Image, ByVal center As Boolean)
+
+    Private Sub setPicImage(ByVal PicBox As PictureBox, ByVal img As Drawing.Image, ByVal center As Boolean)
+        If PicBox.InvokeRequired Then
+            PicBox.Invoke(New SetPicImageDelegate(AddressOf setPicImage), PicBox, img, center)
+            Return
+        End If
+        If center Then
+            PicBox.SizeMode = PictureBoxSizeMode.CenterImage
+        End If
+        Dim old As Drawing.Image = PicBox.Image
+        PicBox.Image = img
+        If Not old Is Nothing AndAlso Not old Is img Then
+            old.Dispose()
         End If
     End Sub
 

@@ -193,15 +193,13 @@ Partial Public Class CYRIBEXFile
                                 '左インデックスを、中央の値以上になるまでインクリメント
                                 Select Case IntCls_SortStyle
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName
-                                        ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType)
+                                        ComparexResultLeft = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
-                                        ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
-                                    ' FileName_FileSize: an equal name counts as smaller only if
-                                    ' the size is also smaller; otherwise the result becomes +1.
-                                    ' FullPathName_FileSize: a path before the pivot's counts as
-                                    ' smaller only if the size is also smaller; otherwise the
-                                    ' result becomes +1 and the left scan stops. Other cases keep
-                                    ' the string result.
+                                        ComparexResultLeft = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType))
+                                    ' FileName_FileSize and FullPathName_FileSize: an equal name
+                                    ' counts as smaller only if the size is also smaller; otherwise
+                                    ' the result becomes +1. Other cases keep the sign of the
+                                    ' string result.
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
                                         ComparexResultLeft = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
                                         If ComparexResultLeft = 0 Then
@@ -212,8 +210,8 @@ Partial Public Class CYRIBEXFile
                                             End If
                                         End If
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                        ComparexResultLeft = String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
-                                        If ComparexResultLeft < 0 Then
+                                        ComparexResultLeft = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_LeftSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType))
+                                        If ComparexResultLeft = 0 Then
                                             If (Cls_FileInfo(Int_LeftSearchIndex).Length < Cls_CenterFileInfo.Length) Then
                                                 ComparexResultLeft = -1
                                             Else
@@ -251,9 +249,9 @@ Partial Public Class CYRIBEXFile
                                 '右インデックスを、中央の値以下になるまでデクリメント
                                 Select Case IntCls_SortStyle
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName
-                                        ComparexResultRight = String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType)
+                                        ComparexResultRight = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
-                                        ComparexResultRight = String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
+                                        ComparexResultRight = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType))
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
                                         ComparexResultRight = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).Name), Cls_CenterFileInfo.Name, IntCls_ComparisonType))
                                         If ComparexResultRight = 0 Then
@@ -264,8 +262,8 @@ Partial Public Class CYRIBEXFile
                                             End If
                                         End If
                                     Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                        ComparexResultRight = String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType)
-                                        If ComparexResultRight > 0 Then
+                                        ComparexResultRight = Math.Sign(String.Compare(CStr(Cls_FileInfo(Int_RightSearchIndex).FullName), Cls_CenterFileInfo.FullName, IntCls_ComparisonType))
+                                        If ComparexResultRight = 0 Then
                                             If (Cls_FileInfo(Int_RightSearchIndex).Length > Cls_CenterFileInfo.Length) Then
                                                 ComparexResultRight = +1
                                             Else

@@ -42,11 +42,11 @@ Partial Public Class Cls_Main
                         Try
                             Select Case IntCls_SortStyle
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName
-                                    IntResult = String.Compare(Cls_FileInfo(IntL).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntL).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType))
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
-                                    IntResult = String.Compare(Cls_FileInfo(IntL).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntL).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType))
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                    IntResult = String.Compare(Cls_FileInfo(IntL).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntL).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType))
                                     If IntResult = 0 Then
                                         ' With size as the second key, equal items never compare
                                         ' as 0. A smaller size counts as less, and an equal or
@@ -60,7 +60,7 @@ Partial Public Class Cls_Main
                                         End If
                                     End If
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                    IntResult = String.Compare(Cls_FileInfo(IntL).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntL).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType))
                                     If IntResult = 0 Then
                                         If Cls_FileInfo(IntL).FInfo.Length < ClsFileList_X.FInfo.Length Then
                                             IntResult = -1
@@ -99,11 +99,11 @@ Partial Public Class Cls_Main
                         Try
                             Select Case IntCls_SortStyle
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName
-                                    IntResult = String.Compare(Cls_FileInfo(IntR).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntR).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType))
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName
-                                    IntResult = String.Compare(Cls_FileInfo(IntR).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntR).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType))
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FileName_FileSize
-                                    IntResult = String.Compare(Cls_FileInfo(IntR).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntR).FInfo.Name, ClsFileList_X.FInfo.Name, IntCls_ComparisonType))
                                     If IntResult = 0 Then
                                         If Cls_FileInfo(IntR).FInfo.Length > ClsFileList_X.FInfo.Length Then
                                             IntResult = 1
@@ -112,7 +112,7 @@ Partial Public Class Cls_Main
                                         End If
                                     End If
                                 Case CYRIBEX_FILE_SEARCH_SORT_STYLE.FullPathName_FileSize
-                                    IntResult = String.Compare(Cls_FileInfo(IntR).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType)
+                                    IntResult = Math.Sign(String.Compare(Cls_FileInfo(IntR).FInfo.FullName, ClsFileList_X.FInfo.FullName, IntCls_ComparisonType))
                                     If IntResult = 0 Then
                                         If Cls_FileInfo(IntR).FInfo.Length > ClsFileList_X.FInfo.Length Then
                                             IntResult = 1

@@ -783,10 +783,10 @@ Module Mdl_Sort
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName
                                     ' Items are Object in the ArrayList, so .Name, .FullName and
                                     ' .Length are reached through late binding.
-                                    IntL_Sort = String.Compare(ClsMdl_FileInfo(IntL_L).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType)
+                                    IntL_Sort = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_L).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FullPathName
-                                    IntL_Sort = String.Compare(ClsMdl_FileInfo(IntL_L).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
+                                    IntL_Sort = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_L).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType))
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
                                     IntL_Sort = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_L).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))
@@ -843,10 +843,10 @@ Module Mdl_Sort
                             '1の場合シフト
                             Select Case IntMdl_SortStyle
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName
-                                    IntL_SortR = String.Compare(ClsMdl_FileInfo(IntL_R).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType)
+                                    IntL_SortR = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_R).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FullPathName
-                                    IntL_SortR = String.Compare(ClsMdl_FileInfo(IntL_R).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType)
+                                    IntL_SortR = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_R).FullName, F_KeyFileInfo.FullName, IntMdl_ComparisonType))
 
                                 Case NSD_FILE_SEARCH_SORT_STYLE.FileName_FileSize
                                     IntL_SortR = Math.Sign(String.Compare(ClsMdl_FileInfo(IntL_R).Name, F_KeyFileInfo.Name, IntMdl_ComparisonType))

@@ -321,21 +321,25 @@ Partial Public Class Frm_ViewResult
             Case Keys.PageUp
                 ' SmallChange of the list's scroll bar is used as the number of items to jump. The
                 ' result is clamped to 0..Count-1, so index 3 with SmallChange 5 lands on 0.
-                IntCls_PicList_SelectIndex -= P_ListAll.VerticalScroll.SmallChange
-                If IntCls_PicList_SelectIndex < 0 Then
-                    IntCls_PicList_SelectIndex = 0
+                If PicList.Count > 0 Then
+                    IntCls_PicList_SelectIndex -= P_ListAll.VerticalScroll.SmallChange
+                    If IntCls_PicList_SelectIndex < 0 Then
+                        IntCls_PicList_SelectIndex = 0
+                    End If
+                    PicList(IntCls_PicList_SelectIndex).PerformClick()
                 End If
-                PicList(IntCls_PicList_SelectIndex).PerformClick()
             Case Keys.PageDown
-                IntCls_PicList_SelectIndex += P_ListAll.VerticalScroll.SmallChange
-                If IntCls_PicList_SelectIndex > PicList.Count - 1 Then
-                    IntCls_PicList_SelectIndex = PicList.Count - 1
+                If PicList.Count > 0 Then
+                    IntCls_PicList_SelectIndex += P_ListAll.VerticalScroll.SmallChange
+                    If IntCls_PicList_SelectIndex > PicList.Count - 1 Then
+                        IntCls_PicList_SelectIndex = PicList.Count - 1
+                    End If
+                    PicList(IntCls_PicList_SelectIndex).PerformClick()
                 End If
-                PicList(IntCls_PicList_SelectIndex).PerformClick()
 
             Case Keys.Delete
                 ' -1 means no item is selected, so Delete then does nothing.
-                If (IntCls_PicList_SelectIndex <> -1) Then
+                If (IntCls_PicList_SelectIndex <> -1) AndAlso IntCls_PicList_SelectIndex < PicList.Count Then
                     PicList(IntCls_PicList_SelectIndex).Btn_Close.PerformClick()
                 End If
 
@@ -516,6 +520,7 @@ Partial Public Class Frm_ViewResult
 
         Dim Bln_Seted As Boolean
         Dim intCnt As Integer
+        Dim Int_SelectBefore As Integer = IntCls_PicList_SelectIndex
 
         Try
 
@@ -545,6 +550,9 @@ Partial Public Class Frm_ViewResult
                 If Int_Page_SelectBeforeIndex < Cmb_List.Items.Count - 1 Then
                     Cmb_List.SelectedIndex = Cmb_List.SelectedIndex + 1
                     Btn_Right_Click_Sub(False)
+                Else
+                    'このページにclickする項目がない
+                    IntCls_PicList_SelectIndex = Int_SelectBefore
                 End If
             End If
 

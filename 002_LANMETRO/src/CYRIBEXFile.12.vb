@@ -586,6 +586,7 @@ Partial Public Class CYRIBEXFile
         'フォルダー削除メイン
         Public Function DeleteFolder(ByVal StrVal_FolderPath As String, ByVal EventVal_DeleteFolderOneFile As DeleteFolderEventHandler, ByVal EventVal_DeleteFolderOneFolder As DeleteFolderEventHandler, ByVal EventVal_DeleteFolderEnd As DeleteFolderEventHandler) As Boolean
             Dim BlnPrv_Ret As Boolean = False
+            Dim BlnListCreated As Boolean = False
 
             ' State is reset at the start of every call, so a stop request set before calling is
             ' discarded.
@@ -607,6 +608,7 @@ Partial Public Class CYRIBEXFile
                         Cls_FileAndFolder_GetList = Nothing
                     End If
                     Cls_FileAndFolder_GetList = New CYRIBEXFile()
+                    BlnListCreated = True
                     BlnPrv_Ret = Cls_FileAndFolder_GetList.GetFileList(StrVal_FolderPath, Nothing, True, 0, 0, System.IO.FileAttributes.System, AddressOf DeleteFolder_OneFileCallBack, Nothing, AddressOf DeleteFolder_OneAllFolderCallBack, AddressOf DeleteFolder_EndCallBack, False)
                 Else
                     '削除フォルダーがない
@@ -623,11 +625,11 @@ Partial Public Class CYRIBEXFile
                         IntCls_EndStyle = CYRIBEXDeleteFolder_EndStyle.ErrStop
                     End If
                     '正常終了しなかった場合End通知
-                    If Cls_FileAndFolder_GetList Is Nothing Then
+                    If BlnListCreated = False Then
                         '1つもAddHanderされていないケースの場合(フォルダーなし)
                         '代表でAddHandler_Event_DeleteFolderEndは、セットする
                         AddHandler_Event_DeleteFolderEnd(EventVal_DeleteFolderEnd)
-                        ' The end event is raised here only when no listing object was created,
+                        ' The end event is raised here only when this call created no listing object,
                         ' that is when the folder was missing or an error came before its
                         ' creation; only the end handler is attached on this path, and the sender
                         ' is Nothing. When a listing object exists, this block raises no end

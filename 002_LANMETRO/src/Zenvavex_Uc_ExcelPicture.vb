@@ -10,7 +10,7 @@ Public Class Zenvavex_Uc_ExcelPicture
     ''' <summary>データ情報</summary>
     Public Property DataInfo As New Zenvavex_DataInfo
     ''' <summary>
-    ''' Calls made through IDisposable run this method, which only releases DataInfo.
+    ''' Calls made through IDisposable run this method, which releases DataInfo and then the control.
     ''' </summary>
     Public Overloads Sub Dispose() Implements IDisposable.Dispose
         Try
@@ -19,5 +19,6 @@ Public Class Zenvavex_Uc_ExcelPicture
         Catch ex As Exception
 
         End Try
+        MyBase.Dispose()
     End Sub
 End Class

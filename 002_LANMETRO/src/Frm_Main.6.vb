@@ -18,13 +18,14 @@ Partial Public Class Frm_Main
                 If CYRIBEX.IsFile(sFileName) Then
 
                     ' プロセスの開始
-                    Dim P As New System.Diagnostics.Process
-                    P.StartInfo.FileName = sFileName
-                    ' In .NET 6, UseShellExecute defaults to False. Setting it to True lets the
-                    ' shell open the .htm file with its registered viewer instead of running it as
-                    ' an executable.
-                    P.StartInfo.UseShellExecute = True
-                    P.Start()
+                    Using P As New System.Diagnostics.Process
+                        P.StartInfo.FileName = sFileName
+                        ' In .NET 6, UseShellExecute defaults to False. Setting it to True lets the
+                        ' shell open the .htm file with its registered viewer instead of running it as
+                        ' an executable.
+                        P.StartInfo.UseShellExecute = True
+                        P.Start()
+                    End Using
 
                 End If
             End Using
@@ -40,11 +41,12 @@ Partial Public Class Frm_Main
         Try
 
             ' プロセスの開始
-            Dim P As New System.Diagnostics.Process
-            P.StartInfo.FileName = "https://www.devsite.example/products/"
-            ' Set to True so the URL opens in the default browser.
-            P.StartInfo.UseShellExecute = True
-            P.Start()
+            Using P As New System.Diagnostics.Process
+                P.StartInfo.FileName = "https://www.devsite.example/products/"
+                ' Set to True so the URL opens in the default browser.
+                P.StartInfo.UseShellExecute = True
+                P.Start()
+            End Using
 
         Catch ex As Exception
         End Try

@@ -417,7 +417,7 @@ Module Mdl_SystemMain
                 If CYRIBEXMsgBox(strErr, MessageBoxButtons.YesNo, Nothing,
                              MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, Nothing) = DialogResult.Yes Then
                     ' Starts only after the user answers Yes.
-                    System.Diagnostics.Process.Start(Str_PgFullPath)
+                    System.Diagnostics.Process.Start(Str_PgFullPath)?.Dispose()
                 End If
             Else
                 strErr &= "管理台帳登録で先にデータ用フォルダを登録後に起動してください。"

@@ -301,23 +301,23 @@ Partial Public Class Frm_Main
                             ' The file is opened only if it exists. Other text does nothing.
                             If ClsNSain.IsFile(TmpStr) = True Then
                                 Using p As New System.Diagnostics.Process
-                                p.StartInfo.FileName = TmpStr
-                                ' On .NET 6 UseShellExecute defaults to False. It must be True to
-                                ' open a workbook with its associated program instead of trying to
-                                ' run it as an executable.
-                                p.StartInfo.UseShellExecute = True
-                                Try
-                                    p.Start()
-                                Catch startEx As Exception
-                                    CYRIBEXMsgBox("ファイルを開けませんでした。" & vbCrLf &
-                                                  startEx.Message _
-                                                  , MessageBoxButtons.OK _
-                                                  , CstClsStr_SystemName _
-                                                  , MessageBoxIcon.Error _
-                                                  , MessageBoxDefaultButton.Button1 _
-                                                  , Me _
-                                                  )
-                                End Try
+                                    p.StartInfo.FileName = TmpStr
+                                    ' On .NET 6 UseShellExecute defaults to False. It must be True to
+                                    ' open a workbook with its associated program instead of trying to
+                                    ' run it as an executable.
+                                    p.StartInfo.UseShellExecute = True
+                                    Try
+                                        p.Start()
+                                    Catch startEx As Exception
+                                        CYRIBEXMsgBox("ファイルを開けませんでした。" & vbCrLf &
+                                                      startEx.Message _
+                                                      , MessageBoxButtons.OK _
+                                                      , CstClsStr_SystemName _
+                                                      , MessageBoxIcon.Error _
+                                                      , MessageBoxDefaultButton.Button1 _
+                                                      , Me _
+                                                      )
+                                    End Try
                                 End Using
                             End If
                         End Using

@@ -127,7 +127,7 @@ Partial Public Class Frm_Main
             Next
 
             ' The saved index picks the open tab, folder mode or file mode. A value outside the
-            ' tab range throws, and the Catch then skips every step below it.
+            ' tab range throws, and the Catch then reports it and skips every step below it.
             Tab_Main.SelectedIndex = SysInfo.Int_GetFileStyle
 
             Panel_Run.Visible = False
@@ -146,7 +146,7 @@ Partial Public Class Frm_Main
             SetRunStatus()
 
         Catch ex As Exception
-
+            CYRIBEXMsgBox(ex.Message, MessageBoxButtons.OK, CstClsStr_SystemName, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, Nothing)
         End Try
     End Sub
 
@@ -330,8 +330,19 @@ Partial Public Class Frm_Main
                             If ClsNSain.IsFolder(TmpStr) = True Then
                                 ' The folder opens in Explorer only when the text names an
                                 ' existing folder.
-                                Using ep As System.Diagnostics.Process = System.Diagnostics.Process.Start("EXPLORER.EXE", TmpStr)
-                                End Using
+                                Try
+                                    Using ep As System.Diagnostics.Process = System.Diagnostics.Process.Start("EXPLORER.EXE", TmpStr)
+                                    End Using
+                                Catch startEx As Exception
+                                    CYRIBEXMsgBox("フォルダーを開けませんでした。" & vbCrLf &
+                                                  startEx.Message _
+                                                  , MessageBoxButtons.OK _
+                                                  , CstClsStr_SystemName _
+                                                  , MessageBoxIcon.Error _
+                                                  , MessageBoxDefaultButton.Button1 _
+                                                  , Me _
+                                                  )
+                                End Try
                             End If
                         End Using
                         Exit Select

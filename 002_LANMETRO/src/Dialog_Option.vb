@@ -95,16 +95,16 @@ Public Class Dialog_Option
                 End If
 
                 Chk_GetPicture_Width.Checked = CYRIBEXPgCliantCls.Bln_GetPictureStyle_Width
-                ' NumericUpDown.Value throws for values outside Minimum–Maximum (0–9999 here). The
-                ' Catch then skips the rest of loading.
-                NUD_GetPicture_Width.Value = CYRIBEXPgCliantCls.Int_GetPictureStyle_Width
+                ' NumericUpDown.Value throws for values outside Minimum–Maximum (0–9999 here), so
+                ' each stored value is first brought into the control's range.
+                NUD_GetPicture_Width.Value = Dialog_RunOption.ClampToRange(NUD_GetPicture_Width, CDec(CYRIBEXPgCliantCls.Int_GetPictureStyle_Width))
 
                 Chk_GetPicture_Height.Checked = CYRIBEXPgCliantCls.Bln_GetPictureStyle_Height
-                NUD_GetPicture_Height.Value = CYRIBEXPgCliantCls.Int_GetPictureStyle_Height
+                NUD_GetPicture_Height.Value = Dialog_RunOption.ClampToRange(NUD_GetPicture_Height, CDec(CYRIBEXPgCliantCls.Int_GetPictureStyle_Height))
 
                 ' The threshold inputs use the default range 0–100, two decimals and an increment
                 ' of 0.01. The scale of 2 is encoded in 131072 = 2 << 16.
-                NUD_MainDisp_001.Value = CDec(CYRIBEXPgCliantCls.Dbl_MainDisp_CheckValue)
+                NUD_MainDisp_001.Value = Dialog_RunOption.ClampToRange(NUD_MainDisp_001, CDec(CYRIBEXPgCliantCls.Dbl_MainDisp_CheckValue))
 
                 Dim IntLp As Integer = CYRIBEXPgCliantCls.Int_ListDisp_DispData
 
@@ -115,13 +115,13 @@ Public Class Dialog_Option
                         RB_ListDisp_01_02.Checked = True
                 End Select
 
-                NUD_ListDisp_01_02.Value = CDec(CYRIBEXPgCliantCls.Dbl_ListDisp_CheckValue)
+                NUD_ListDisp_01_02.Value = Dialog_RunOption.ClampToRange(NUD_ListDisp_01_02, CDec(CYRIBEXPgCliantCls.Dbl_ListDisp_CheckValue))
 
                 Chk_ListDisp_02.Checked = CYRIBEXPgCliantCls.Bln_SelectColorRed_Value0
-                NUD_ListDisp_02.Value = CDec(CYRIBEXPgCliantCls.Dbl_SelectColorRed_Value0)
+                NUD_ListDisp_02.Value = Dialog_RunOption.ClampToRange(NUD_ListDisp_02, CDec(CYRIBEXPgCliantCls.Dbl_SelectColorRed_Value0))
 
                 Chk_ListDisp_03.Checked = CYRIBEXPgCliantCls.Bln_SelectColorYellow_Value
-                NUD_ListDisp_03.Value = CDec(CYRIBEXPgCliantCls.Dbl_SelectColorYellow_Value)
+                NUD_ListDisp_03.Value = Dialog_RunOption.ClampToRange(NUD_ListDisp_03, CDec(CYRIBEXPgCliantCls.Dbl_SelectColorYellow_Value))
 
                 ' Called directly because RB_GetPicture_01 is already checked by the designer.
                 ' Setting it to True again raises no CheckedChanged, so the enabled states would

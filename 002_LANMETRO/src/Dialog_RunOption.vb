@@ -141,7 +141,7 @@ Public Class Dialog_RunOption
         End Try
     End Sub
 
-    Private Shared Function ClampToRange(nud As NumericUpDown, value As Decimal) As Decimal
+    Friend Shared Function ClampToRange(nud As NumericUpDown, value As Decimal) As Decimal
         Return Math.Min(Math.Max(value, nud.Minimum), nud.Maximum)
     End Function
 

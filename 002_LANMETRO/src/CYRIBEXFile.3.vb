@@ -259,10 +259,10 @@ Partial Public Class CYRIBEXFile
                   FolderList = ClsLocal_DirInfo.GetDirectories
                   For Each MainFolderInfo In FolderList
                     Try
-                      ' A False from any subfolder returns False from every level above it, so one
-                      ' stop unwinds the recursion. An exception from one subfolder is swallowed
-                      ' and the next sibling is still walked.
-                      If GetFolderListSub(ClsVal_FolderGetInfo, MainFolderInfo.FullName) = False Then
+                      ' A False from a subfolder after a stop returns False from every level above
+                      ' it, so one stop unwinds the recursion. An exception in one subfolder is
+                      ' swallowed and the next sibling is still walked.
+                      If GetFolderListSub(ClsVal_FolderGetInfo, MainFolderInfo.FullName) = False AndAlso BlnCls_StopGetFolderList Then
                         Return BlnLocal_Ret
                       End If
                     Catch ex As Exception

@@ -286,8 +286,10 @@ Module Mdl_SystemMain
             Dim IntWork_Pos As Integer = StrWork_FolderName.LastIndexOf(IO.Path.DirectorySeparatorChar)
             If IntWork_Pos <> -1 Then
                 StrWork_FolderName = StrWork_FolderName.Substring(0, IntWork_Pos)
+            Else
+                StrWork_FolderName = String.Empty
             End If
-            If IO.Directory.Exists(StrWork_FolderName) = False Then
+            If StrWork_FolderName <> String.Empty AndAlso IO.Directory.Exists(StrWork_FolderName) = False Then
                 IO.Directory.CreateDirectory(StrWork_FolderName)
             End If
             Dim xs As Xml.Serialization.XmlSerializer = Nothing

@@ -1601,7 +1601,7 @@ Public Class CYRIBEXClass
                                 ClsRef_Info = CType(ClsWork.Deserialize(Strm), CYRIBEX_IConFileListInfo)
                                 ' Clone gives the result its own array, separate from the
                                 ' deserialized object.
-                                ReadIConFileName = ClsRef_Info.Str_FileName.Clone
+                                If ClsRef_Info.Str_FileName IsNot Nothing Then ReadIConFileName = ClsRef_Info.Str_FileName.Clone
                                 Strm.Close()
 
                             End Using

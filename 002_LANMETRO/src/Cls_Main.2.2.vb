@@ -489,20 +489,21 @@ Partial Public Class Cls_Main
                                            ByVal IntVal_CheckPoint As Integer) As Integer
             Dim IntRet As Integer = -1
             Dim IntCrLfPoint As Integer
+            Dim IntPos As Integer = -1
             Dim StrChkLine() As String = {vbCr & vbLf, vbLf, vbCr}
 
-            ' The same CRLF-first order applies here: a lone LF or CR is looked for only when no
-            ' CRLF follows the start point.
+            ' Every kind is tried, and the break nearest the start point gives the result. CRLF is
+            ' tried first, so a CRLF pair wins over the lone CR at the same position.
             For IntC As Integer = 0 To StrChkLine.Length - 1
                 ' The start position is zero-based. A value past the end of the text makes IndexOf
                 ' throw, and there is no Try here. A value equal to the length returns -1.
                 IntCrLfPoint = StrRef_Text.IndexOf(StrChkLine(IntC), IntVal_CheckPoint)
-                If IntCrLfPoint <> -1 Then
+                If IntCrLfPoint <> -1 AndAlso (IntPos = -1 OrElse IntCrLfPoint < IntPos) Then
                     ' The result points just past the break, which is the start of the next line:
                     ' "ab" & vbCrLf & "cd" searched from 0 gives 4. When no break follows, -1 is
                     ' returned.
+                    IntPos = IntCrLfPoint
                     IntRet = IntCrLfPoint + StrChkLine(IntC).Length
-                    Exit For
                 End If
             Next
 

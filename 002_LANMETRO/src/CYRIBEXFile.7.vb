@@ -231,12 +231,15 @@ Partial Public Class CYRIBEXFile
                             Dim Loc_fsSource As System.IO.FileStream : Loc_fsSource = Nothing
                             '全角チェック
                             Dim StrLoc_GetCurrentDirectory As String
+                            SyncLock Obj_CurrentDirectoryLock
                             StrLoc_GetCurrentDirectory = System.IO.Directory.GetCurrentDirectory()
+                            End SyncLock
                             ' When the path holds a full-width space before a separator, the
                             ' stream is opened by its bare file name after changing the process
                             ' current directory. The Finally block always restores the directory.
                             ' If opening fails, the exception is passed on to the outer handler.
                             If StrLoc_Source.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
+                                SyncLock Obj_CurrentDirectoryLock
                                 Try
                                     Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Source)
                                     Using loc_fs As New CYRIBEXFile
@@ -248,6 +251,7 @@ Partial Public Class CYRIBEXFile
                                 Finally
                                     System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
                                 End Try
+                                End SyncLock
                             Else
                                 Loc_fsSource = New System.IO.FileStream(StrLoc_Source, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
                             End If
@@ -255,6 +259,7 @@ Partial Public Class CYRIBEXFile
                             Dim Loc_fsTarget As System.IO.FileStream : Loc_fsTarget = Nothing
                             '全角チェック
                             If StrLoc_Target.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
+                                SyncLock Obj_CurrentDirectoryLock
                                 Try
                                     Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
                                     Using loc_fs As New CYRIBEXFile
@@ -265,6 +270,7 @@ Partial Public Class CYRIBEXFile
                                 Finally
                                     System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
                                 End Try
+                                End SyncLock
                             Else
                                 Loc_fsTarget = New System.IO.FileStream(StrLoc_Target, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
                             End If
@@ -276,6 +282,7 @@ Partial Public Class CYRIBEXFile
                             If BlnCls_CopyCompare Then
                                 '全角チェック
                                 If StrLoc_Target.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
+                                    SyncLock Obj_CurrentDirectoryLock
                                     Try
                                         Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
                                         Using loc_fs As New CYRIBEXFile
@@ -283,9 +290,11 @@ Partial Public Class CYRIBEXFile
                                         End Using
                                         Loc_fsDestinationRead = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
                                     Catch ex As Exception
+                                        Throw
                                     Finally
                                         System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
                                     End Try
+                                    End SyncLock
                                 Else
                                     Loc_fsDestinationRead = New System.IO.FileStream(StrLoc_Target, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
                                 End If

@@ -276,7 +276,7 @@ NextContinue:
                             FS_Source = New IO.FileStream(SourceInfo.Name, IO.FileMode.Open, IO.FileAccess.Read,
                                                           IO.FileShare.Read, 8, Bln_DirectIO)
                         Catch ex As Exception
-
+                            Throw
                         Finally
                             System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
                         End Try
@@ -285,6 +285,7 @@ NextContinue:
                         FS_Source = New IO.FileStream(Str_SourceFile, IO.FileMode.Open, IO.FileAccess.Read,
                                                       IO.FileShare.Read, 8, Bln_DirectIO)
                     End If
+                    Struct_CopyInfo.FS_Source = FS_Source
 #End Region
 
                     FS_Destinations = Nothing
@@ -292,6 +293,7 @@ NextContinue:
                     Dim FS_ComparisonDestinations() As IO.FileStream = Nothing
 
                     ReDim FS_ComparisonDestinations(Str_DestinationFile.Length - 1)
+                    Struct_CopyInfo.FS_Destinations = FS_Destinations : Struct_CopyInfo.FS_DestinationReads = FS_ComparisonDestinations
                     ' Only the first destination is opened for asynchronous I/O, and only on the
                     ' asynchronous path; the others are opened synchronously.
                     For Int_ErrCheckCounter = 0 To Str_DestinationFile.Length - 1
@@ -346,7 +348,7 @@ NextContinue:
                                         FS_ComparisonDestinations(Int_ErrCheckCounter) = New IO.FileStream(SourceInfo.Name, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
                                                     IO.FileShare.ReadWrite, 8, False)
                                     Catch ex As Exception
-
+                                        Throw
                                     Finally
                                         System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
                                     End Try

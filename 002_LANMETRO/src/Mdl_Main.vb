@@ -444,6 +444,7 @@ Public Module Mdl_Main
     Private Declare Function IsClipboardFormatAvailable Lib "user32" (ByVal wFormat As Int32) As Int32
     Private Declare Function GetClipboardData Lib "user32" (ByVal wFormat As Int32) As IntPtr
     Private Declare Function CloseClipboard Lib "user32" () As Int32
+    Private Declare Function CopyEnhMetaFile Lib "gdi32" (ByVal hemfSrc As IntPtr, ByVal lpszFile As String) As IntPtr
 
     ''' <summary>
     ''' Standard Win32 clipboard format identifiers. An untyped Const is Integer here.
@@ -564,7 +565,8 @@ Public Module Mdl_Main
             Try
                 If IsClipboardFormatAvailable(CF_ENHMETAFILE) <> 0 Then
                     Dim hEMF As IntPtr = GetClipboardData(CF_ENHMETAFILE)
-                    GetEnhMetafileOnClipboard = New System.Drawing.Imaging.Metafile(hEMF, True)
+                    ' The clipboard owns hEMF, so the metafile is made from a copy that it may delete.
+                    GetEnhMetafileOnClipboard = New System.Drawing.Imaging.Metafile(CopyEnhMetaFile(hEMF, Nothing), True)
                 End If
             Finally
                 '後処理

@@ -154,6 +154,17 @@ Public Class CompareJobTests
         Assert.Empty(Directory.GetFiles(StrCls_Result, "調査結果.csv", SearchOption.AllDirectories).Where(Function(StrOne) New FileInfo(StrOne).Length > 0))
     End Sub
 
+    <Fact>
+    Public Sub RunSub_WhenAFolderCannotBeListed_EndsWithTheErrorCode()
+        ' 調査前の確認のあとでフォルダーが消えた場合：正常終了（0）ではなくエラー（80001）
+        BlnPub_SampleProgram = True
+        SetFolders(BookPath("nothere"), BookPath("fb"), True, True)
+        Using FrmMain As New Frm_Main
+            Dim OsidInfo As New OSID_Info With {.zenvavex_Background = New Zenvavex_Class.Zenvavex_Background}
+            Assert.Equal(80001, CInt(CallPrivate(FrmMain, "Run_Sub", Nothing, Nothing, OsidInfo)))
+        End Using
+    End Sub
+
 #Region "ヘルパー"
 
     Private Function BookPath(ByVal StrName As String) As String

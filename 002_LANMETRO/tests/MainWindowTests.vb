@@ -36,6 +36,15 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub SavedWindowRightOfTheScreens_StartsOnAScreen()
+        Using FrmOne As New Form With {.StartPosition = FormStartPosition.Manual, .Width = 300, .Height = 200}
+            Dim ClsState As New ClsSystemMain.Zenvavex_WindowState With {.Top = 100, .Left = 50000, .Width = 300, .Height = 200, .WindowState = 0}
+            Call New Zenvavex_Form().SetStartPosition(FrmOne, ClsState)
+            Assert.InRange(FrmOne.Left, Screen.PrimaryScreen.Bounds.Left, Screen.PrimaryScreen.Bounds.Right - 1)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FolderBox_AcceptsOneDroppedFolder_AndRefusesAFile()
         Dim StrDir As String = NewTempFolder()
         Dim StrFile As String = Path.Combine(StrDir, "a.xlsx")

@@ -44,6 +44,24 @@ Public Class RunOptionTests
     End Sub
 
     <Fact>
+    Public Sub OK_AfterAStoredValueOutOfRange_KeepsTheOtherSettings()
+        Dim ClsSaved As ClsSystemMain.CYRIBEXPgSystemCliantInfo = ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
+        Dim ClsInfo As New ClsSystemMain.CYRIBEXPgSystemCliantInfo With {.Int_GanmaCheck_Count = 0, .Int_ShapeMatchModes = 2}
+        ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = ClsInfo
+        Try
+            Using DlgRun As New Dialog_RunOption
+                DlgRun.Show()
+                DlgRun.OK_Button.PerformClick()
+            End Using
+            ' 0 は回数の最小値 1 になり、その後の照合モードも読まれて書き戻される
+            Assert.Equal(1.0, ClsInfo.Int_GanmaCheck_Count)
+            Assert.Equal(2, ClsInfo.Int_ShapeMatchModes)
+        Finally
+            ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = ClsSaved
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SettingCheck_ShowsTheDialogsSteps_AndFollowsAChangedValue()
         Dim ClsSaved As ClsSystemMain.CYRIBEXPgSystemCliantInfo = ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
         ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = New ClsSystemMain.CYRIBEXPgSystemCliantInfo

@@ -210,6 +210,23 @@ Public Class ViewResultTests
     End Sub
 
     <Fact>
+    Public Sub Keys_OnAnEmptyList_DoNothing()
+        Dim StrTemp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Dim StrCsv As String = WriteCsv(NewResultFolder(StrTemp), New String() {})
+        NewSettings(2, ClsSystemMain.CYRIBEX_EXCLUSION_STYLE.STYLE_LEAVE)
+
+        Dim FrmView As Frm_ViewResult = OpenViewer(StrCsv)
+        Try
+            Assert.Empty(PicList(FrmView))
+            For Each KeyOne As Keys In {Keys.Home, Keys.End, Keys.PageUp, Keys.PageDown, Keys.Delete}
+                CallPrivate(FrmView, "Txt_Key_KeyDown", FrmView.Txt_Key, New KeyEventArgs(KeyOne))
+            Next
+        Finally
+            CloseViewer(FrmView, StrTemp)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExcludePair_LeaveStyle_HidesTheRowInPlace()
         Dim StrTemp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim StrDir As String = NewResultFolder(StrTemp)
@@ -242,6 +259,7 @@ Public Class ViewResultTests
             WithAnswers(DialogResult.Yes, Sub() CallPrivate(FrmView, "CloseButton_Click", PicList(FrmView)(0).CloseButton, EventArgs.Empty))
             ' 詰める：1 ページ目は 2 ページ目の先頭で埋まり、番号は見えている組の中で数える
             Assert.Equal(New Double() {0.2, 0.5}, PicList(FrmView).Select(Function(p) p.Value).ToArray())
+            Assert.Equal(PicList(FrmView)(0).Bottom, PicList(FrmView)(1).Top)
             Assert.Equal(New Integer() {1, 2}, CType(FrmView.Cmb_List.Items(0), Frm_ViewResult.Zenvavex_Cmb_Item).List_ItemIndex.ToArray())
             Assert.Equal(New Integer() {3}, CType(FrmView.Cmb_List.Items(1), Frm_ViewResult.Zenvavex_Cmb_Item).List_ItemIndex.ToArray())
             Assert.Equal("1 / 3", FrmView.Lbl_DataCount.Text)

@@ -232,7 +232,7 @@ Partial Public Class CYRIBEXFile
                             '全角チェック
                             Dim StrLoc_GetCurrentDirectory As String
                             SyncLock Obj_CurrentDirectoryLock
-                            StrLoc_GetCurrentDirectory = System.IO.Directory.GetCurrentDirectory()
+                                StrLoc_GetCurrentDirectory = System.IO.Directory.GetCurrentDirectory()
                             End SyncLock
                             ' When the path holds a full-width space before a separator, the
                             ' stream is opened by its bare file name after changing the process
@@ -240,17 +240,17 @@ Partial Public Class CYRIBEXFile
                             ' If opening fails, the exception is passed on to the outer handler.
                             If StrLoc_Source.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
                                 SyncLock Obj_CurrentDirectoryLock
-                                Try
-                                    Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Source)
-                                    Using loc_fs As New CYRIBEXFile
-                                        System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Source, True))
-                                    End Using
-                                    Loc_fsSource = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
-                                Catch ex As Exception
-                                    Throw
-                                Finally
-                                    System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
-                                End Try
+                                    Try
+                                        Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Source)
+                                        Using loc_fs As New CYRIBEXFile
+                                            System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Source, True))
+                                        End Using
+                                        Loc_fsSource = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
+                                    Catch ex As Exception
+                                        Throw
+                                    Finally
+                                        System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
+                                    End Try
                                 End SyncLock
                             Else
                                 Loc_fsSource = New System.IO.FileStream(StrLoc_Source, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read, 8, True)
@@ -260,16 +260,16 @@ Partial Public Class CYRIBEXFile
                             '全角チェック
                             If StrLoc_Target.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
                                 SyncLock Obj_CurrentDirectoryLock
-                                Try
-                                    Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
-                                    Using loc_fs As New CYRIBEXFile
-                                        System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Target, True))
-                                    End Using
-                                    Loc_fsTarget = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
-                                Catch ex As Exception
-                                Finally
-                                    System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
-                                End Try
+                                    Try
+                                        Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
+                                        Using loc_fs As New CYRIBEXFile
+                                            System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Target, True))
+                                        End Using
+                                        Loc_fsTarget = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
+                                    Catch ex As Exception
+                                    Finally
+                                        System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
+                                    End Try
                                 End SyncLock
                             Else
                                 Loc_fsTarget = New System.IO.FileStream(StrLoc_Target, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
@@ -283,17 +283,17 @@ Partial Public Class CYRIBEXFile
                                 '全角チェック
                                 If StrLoc_Target.IndexOf("　" & IO.Path.DirectorySeparatorChar) <> -1 Then
                                     SyncLock Obj_CurrentDirectoryLock
-                                    Try
-                                        Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
-                                        Using loc_fs As New CYRIBEXFile
-                                            System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Target, True))
-                                        End Using
-                                        Loc_fsDestinationRead = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
-                                    Catch ex As Exception
-                                        Throw
-                                    Finally
-                                        System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
-                                    End Try
+                                        Try
+                                            Dim Loc_fsi As New System.IO.FileInfo(StrLoc_Target)
+                                            Using loc_fs As New CYRIBEXFile
+                                                System.IO.Directory.SetCurrentDirectory(loc_fs.GetFolderPathName(StrLoc_Target, True))
+                                            End Using
+                                            Loc_fsDestinationRead = New System.IO.FileStream(Loc_fsi.Name, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)
+                                        Catch ex As Exception
+                                            Throw
+                                        Finally
+                                            System.IO.Directory.SetCurrentDirectory(StrLoc_GetCurrentDirectory)
+                                        End Try
                                     End SyncLock
                                 Else
                                     Loc_fsDestinationRead = New System.IO.FileStream(StrLoc_Target, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite, 8, True)

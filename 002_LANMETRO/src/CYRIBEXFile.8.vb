@@ -265,21 +265,21 @@ NextContinue:
                     'ソースはコピー元アイテムをオープン
                     If Str_SourceFile.IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
                         SyncLock Obj_CurrentDirectoryLock
-                        Try
-                            Dim SourceInfo As New IO.FileInfo(Str_SourceFile)
-                            Using Class_File As New CYRIBEXFile
-                                System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_SourceFile, True))
-                            End Using
-                            ' useAsync follows Bln_DirectIO, so large files are opened for
-                            ' overlapped I/O, which the BeginRead at the end relies on. The 8-byte
-                            ' stream buffer leaves chunking to DataBuff.
-                            FS_Source = New IO.FileStream(SourceInfo.Name, IO.FileMode.Open, IO.FileAccess.Read,
-                                                          IO.FileShare.Read, 8, Bln_DirectIO)
-                        Catch ex As Exception
-                            Throw
-                        Finally
-                            System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
-                        End Try
+                            Try
+                                Dim SourceInfo As New IO.FileInfo(Str_SourceFile)
+                                Using Class_File As New CYRIBEXFile
+                                    System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_SourceFile, True))
+                                End Using
+                                ' useAsync follows Bln_DirectIO, so large files are opened for
+                                ' overlapped I/O, which the BeginRead at the end relies on. The 8-byte
+                                ' stream buffer leaves chunking to DataBuff.
+                                FS_Source = New IO.FileStream(SourceInfo.Name, IO.FileMode.Open, IO.FileAccess.Read,
+                                                              IO.FileShare.Read, 8, Bln_DirectIO)
+                            Catch ex As Exception
+                                Throw
+                            Finally
+                                System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
+                            End Try
                         End SyncLock
                     Else
                         FS_Source = New IO.FileStream(Str_SourceFile, IO.FileMode.Open, IO.FileAccess.Read,
@@ -310,22 +310,22 @@ NextContinue:
 
                             If Str_DestinationFile(Int_ErrCheckCounter).IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
                                 SyncLock Obj_CurrentDirectoryLock
-                                Try
-                                    Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
-                                    Using Class_File As New CYRIBEXFile
-                                        System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_DestinationFile(Int_ErrCheckCounter), True))
-                                    End Using
-                                    ' OpenOrCreate does not truncate; SetLength(0) below empties
-                                    ' an existing file after the optional comparison stream is
-                                    ' opened. ReadWrite sharing is needed so that stream can open
-                                    ' the same file a second time.
-                                    FS_Destinations(Int_ErrCheckCounter) = New IO.FileStream(SourceInfo.Name, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
-                                                IO.FileShare.ReadWrite, 8, BlnLoc_SameFileCopy)
-                                Catch ex As Exception
+                                    Try
+                                        Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
+                                        Using Class_File As New CYRIBEXFile
+                                            System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_DestinationFile(Int_ErrCheckCounter), True))
+                                        End Using
+                                        ' OpenOrCreate does not truncate; SetLength(0) below empties
+                                        ' an existing file after the optional comparison stream is
+                                        ' opened. ReadWrite sharing is needed so that stream can open
+                                        ' the same file a second time.
+                                        FS_Destinations(Int_ErrCheckCounter) = New IO.FileStream(SourceInfo.Name, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
+                                                    IO.FileShare.ReadWrite, 8, BlnLoc_SameFileCopy)
+                                    Catch ex As Exception
 
-                                Finally
-                                    System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
-                                End Try
+                                    Finally
+                                        System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
+                                    End Try
                                 End SyncLock
                             Else
                                 FS_Destinations(Int_ErrCheckCounter) = New IO.FileStream(Str_DestinationFile(Int_ErrCheckCounter), IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
@@ -339,19 +339,19 @@ NextContinue:
                                 ' writes.
                                 If Str_DestinationFile(Int_ErrCheckCounter).IndexOf(ChrW(&H3000) & IO.Path.DirectorySeparatorChar) <> -1 Then
                                     SyncLock Obj_CurrentDirectoryLock
-                                    Try
-                                        Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
-                                        Using Class_File As New CYRIBEXFile
-                                            System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_DestinationFile(Int_ErrCheckCounter), True))
-                                        End Using
-                                        'ファイルのコピーの正確性をチェックする場合はコピー先ストリームを作成
-                                        FS_ComparisonDestinations(Int_ErrCheckCounter) = New IO.FileStream(SourceInfo.Name, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
-                                                    IO.FileShare.ReadWrite, 8, False)
-                                    Catch ex As Exception
-                                        Throw
-                                    Finally
-                                        System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
-                                    End Try
+                                        Try
+                                            Dim SourceInfo As New IO.FileInfo(Str_DestinationFile(Int_ErrCheckCounter))
+                                            Using Class_File As New CYRIBEXFile
+                                                System.IO.Directory.SetCurrentDirectory(Class_File.GetFolderPathName(Str_DestinationFile(Int_ErrCheckCounter), True))
+                                            End Using
+                                            'ファイルのコピーの正確性をチェックする場合はコピー先ストリームを作成
+                                            FS_ComparisonDestinations(Int_ErrCheckCounter) = New IO.FileStream(SourceInfo.Name, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite,
+                                                        IO.FileShare.ReadWrite, 8, False)
+                                        Catch ex As Exception
+                                            Throw
+                                        Finally
+                                            System.IO.Directory.SetCurrentDirectory(CurrentDirectory1)
+                                        End Try
                                     End SyncLock
                                 Else
                                     'ファイルのコピーの正確性をチェックする場合はコピー先ストリームを作成

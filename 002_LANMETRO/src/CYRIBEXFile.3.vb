@@ -42,7 +42,7 @@ Partial Public Class CYRIBEXFile
             If Cls_SFolderInfo Is Nothing = False Then
               Cls_SFolderInfo.Clear()
             Else
-              Cls_SFolderInfo = New Collections.SortedList
+              Cls_SFolderInfo = New Collections.SortedList(New CYRIBEX_FOLDER_SEARCH_DATA_INFO)
             End If
         End Select
 
@@ -355,8 +355,8 @@ Partial Public Class CYRIBEXFile
                                      ByVal EventVal_GetFileFolderCountOneFolderEnd As FileFolderCountEventHandler, _
                                      ByVal EventVal_GetFileFolderCountEnd As FileFolderCountEventHandler) As Boolean
     Dim BlnLocal_Ret As Boolean = False
-    ' The flag is set to NotRunning in Finally as soon as this method returns, even when the
-    ' background count has just been started.
+    ' The flag is set back to NotRunning in Finally only when the background count was not
+    ' started.
     IntCls_GetFileFolderCountRun = CYRIBEX_File_Run_Style.Running
     ' A stop set before the call has no effect, because every start resets it. Set
     ' StopGetFileFolderCount only while the count is running.
@@ -436,7 +436,8 @@ Partial Public Class CYRIBEXFile
       End If
     Catch ex As Exception
     Finally
-      IntCls_GetFileFolderCountRun = CYRIBEX_File_Run_Style.NotRunning
+      ' A started count is left Running; GetFileFolderCountSubCallBack clears it when the count ends.
+      If BlnLocal_Ret = False Then IntCls_GetFileFolderCountRun = CYRIBEX_File_Run_Style.NotRunning
     End Try
     Return BlnLocal_Ret
   End Function

@@ -45,6 +45,13 @@ Partial Public Class CYRIBEXFile
 
             Dim I_SourceIndxWork As Integer
 
+            ' The last "*" met in this pass: the index of the token after it (-1 when none) and the
+            ' source position where that token's match begins.
+            Dim IntL_StarIndex As Integer
+            Dim IntL_StarPoint As Integer
+            Dim BlnL_AfterStar As Boolean
+            Dim BlnL_Miss As Boolean
+
             '==============================
             '検索文字列に**が残存すれば*にまとめる。
             '残存しなければ途中でループから抜ける
@@ -113,12 +120,15 @@ Partial Public Class CYRIBEXFile
                 '==============================
                 BlnL_SorceCheck = True
                 IntL_SourceSearchStartPos = IntL_SourceIndex
+                IntL_StarIndex = -1
+                BlnL_AfterStar = False
                 ' The retry loop ends with False once the start position is past the end of the
                 ' source.
                 If IntL_SourceIndex > IntL_StrTargetLen Then
                     Exit Do
                 End If
                 For IntL_SearchIndex = 0 To StrL_SearchStrArr.Length - 1
+                    BlnL_Miss = False
                     Select Case StrL_SearchStrArr(IntL_SearchIndex) '検索条件文字
                         Case "?"
                             ' A "?" consumes exactly one source character. When none is left it
@@ -134,11 +144,14 @@ Partial Public Class CYRIBEXFile
                             End If
                         Case "*"
                             '検索元の先頭を進めることなく次に処理順を変える
+                            IntL_StarIndex = IntL_SearchIndex + 1
+                            IntL_StarPoint = IntL_SourceIndex
+                            BlnL_AfterStar = True
                         Case Else '＊・？以外なら
-                            ' Literal tokens are looked up with IndexOf from the current position,
-                            ' so a literal can match further ahead in the source. On success the
-                            ' position moves past the token. For example, "bc" found at index 3
-                            ' moves the position to 5.
+                            ' Literal tokens are looked up with IndexOf from the current position.
+                            ' Only a literal after "*" may lie further ahead; any other must start
+                            ' at the current position. On success the position moves past the
+                            ' token. For example, "bc" found at index 3 moves the position to 5.
                             I_SourceIndxWork = StrL_Target.IndexOf(StrL_SearchStrArr(IntL_SearchIndex), IntL_SourceIndex)
                             ' If the first token is not found from this position onward, no later
                             ' start can find it either, so retrying stops. A missing later token
@@ -154,9 +167,33 @@ Partial Public Class CYRIBEXFile
                                 Exit For
                             Else
                                 '見つかった場合
+                                If BlnL_AfterStar Then
+                                    ' The "*" takes the characters skipped to reach the literal.
+                                    IntL_StarPoint = IntL_StarPoint + I_SourceIndxWork - IntL_SourceIndex
+                                    BlnL_AfterStar = False
+                                ElseIf I_SourceIndxWork <> IntL_SourceIndex Then
+                                    BlnL_Miss = True
+                                End If
                                 IntL_SourceIndex = I_SourceIndxWork + StrL_SearchStrArr(IntL_SearchIndex).Length
                             End If
                     End Select  '＊・？以外なら
+                    ' The whole name must be used up unless the pattern ends with "*".
+                    If IntL_SearchIndex = StrL_SearchStrArr.Length - 1 AndAlso StrL_SearchStrArr(IntL_SearchIndex) <> "*" AndAlso IntL_SourceIndex <> IntL_StrTargetLen Then
+                        BlnL_Miss = True
+                    End If
+                    If BlnL_Miss Then
+                        ' Without a "*" before, nothing else can fit. Otherwise that "*" takes one
+                        ' character more and the tokens after it are checked again.
+                        IntL_StarPoint = IntL_StarPoint + 1
+                        If IntL_StarIndex = -1 OrElse IntL_StarPoint > IntL_StrTargetLen Then
+                            BlnL_SorceCheck = False
+                            BlnL_BreakErr = True
+                            Exit For
+                        End If
+                        IntL_SourceIndex = IntL_StarPoint
+                        IntL_SearchIndex = IntL_StarIndex - 1
+                        BlnL_AfterStar = True
+                    End If
                 Next
                 '判別終了
                 '==============================

@@ -418,8 +418,8 @@ Partial Public Class CYRIBEXFile
     ''' <param name="StrVal_Path"></param>
     ''' <returns></returns>
     Public Function AddFolder_yMdHHMMSS(ByVal StrVal_Path As String) As String
-        ' The one-argument form always uses the 12-hour stamp.
-        Return Me.AddFolder_yMdHHMMSS(StrVal_Path, False)
+        ' The one-argument form uses the 24-hour stamp that the name gives.
+        Return Me.AddFolder_yMdHHMMSS(StrVal_Path, True)
     End Function
     Public Function AddFolder_yMdHHMMSS(ByVal StrVal_Path As String, ByVal BlnVal_24 As Boolean) As String
         ' On a null path EndsWith throws, the error is swallowed and Nothing comes back. The stamp

@@ -331,11 +331,13 @@ Public Class Dialog_Option
 
                 With Cmb_Encode
                     ' The Encoding object is stored first and the code page is derived from it, so
-                    ' both settings always agree. Loading matches on the code page.
-                    CYRIBEXPgCliantCls.Enc_CsvEncodeing = (CType(.Items.Item(.SelectedIndex), CYRIBEXClass.CYRIBEX_EncodeInfo)).Encode
+                    ' both settings always agree. Loading matches on the code page. With no
+                    ' selection (a stored code page that is not listed) both are kept as they are.
+                    If .SelectedIndex <> -1 Then
+                        CYRIBEXPgCliantCls.Enc_CsvEncodeing = (CType(.Items.Item(.SelectedIndex), CYRIBEXClass.CYRIBEX_EncodeInfo)).Encode
+                        CYRIBEXPgCliantCls.Int_CsvEncodeing = CYRIBEXPgCliantCls.Enc_CsvEncodeing.CodePage
+                    End If
                 End With
-
-                CYRIBEXPgCliantCls.Int_CsvEncodeing = CYRIBEXPgCliantCls.Enc_CsvEncodeing.CodePage
 
                 With Cmb_Special_004
                     CYRIBEXPgCliantCls.Int_ResizeGridCount = (CType(.Items.Item(.SelectedIndex), NSDPG_Main.CYRIBEX_IntInfo)).Value

@@ -393,6 +393,8 @@ Partial Public Class Frm_Main
                     End If
 
                 Catch ex As Exception
+                    ' An error while setting up the run is reported, not shown as a finished run.
+                    iRes = 80001
                 Finally
                     If nsdd IsNot Nothing Then
                         nsdd.Dispose()

@@ -346,8 +346,8 @@ Friend Module Mdl_Picture
             Select Case IntVal_Style
                 Case SavePicturStyle.jpeg
                     Dim myEncoderParameters As New System.Drawing.Imaging.EncoderParameters(1)
-                    ' The JPEG quality is fixed at 60 here.
-                    Dim myEncoderParameter As New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, System.Convert.ToInt64(60))
+                    ' The JPEG quality is the one the caller passes (100 by default).
+                    Dim myEncoderParameter As New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, System.Convert.ToInt64(IntVal_Quality))
                     myEncoderParameters.Param(0) = myEncoderParameter
 
                     Dim myCodecInfo As System.Drawing.Imaging.ImageCodecInfo = GetEncoderInfo("image/jpeg")

@@ -287,6 +287,12 @@ Module Mdl_Search
          Dim IntLcl_LoopStartPoint As Integer 'チェックループの開始位置
          Dim IntLcl_ChkTmp As Integer
          Dim IntLcl_MatchStart As Integer
+         ' The last "*" met in this attempt: the index of the part after it (-1 when none) and the
+         ' position where that part's match begins.
+         Dim IntLcl_StarIndex As Integer
+         Dim IntLcl_StarPoint As Integer
+         Dim BlnLcl_AfterStar As Boolean
+         Dim BlnLcl_Miss As Boolean
 
          ' Replace does not rescan its own output, so "a***b" becomes "a**b" after one pass. The
          ' loop repeats until the length stops changing.
@@ -337,6 +343,8 @@ Module Mdl_Search
             Dim BlnLcl_SuccessFlg As Boolean = True
             IntLcl_LoopPoint = IntLcl_LoopStartPoint
             IntLcl_MatchStart = IntLcl_LoopPoint
+            IntLcl_StarIndex = -1
+            BlnLcl_AfterStar = False
 
             '最大値の場合、抜ける
             If IntLcl_LoopStartPoint > IntLcl_Length - 1 Then
@@ -345,6 +353,7 @@ Module Mdl_Search
 
 
             For IntLcl_Loop1 As Integer = 0 To StrLcl_SearchArray.Length - 1
+               BlnLcl_Miss = False
 
                Select Case StrLcl_SearchArray(IntLcl_Loop1)
 
@@ -362,9 +371,12 @@ Module Mdl_Search
                      End If
 
 
-                  ' A leading "*" is skipped. Elsewhere "*" takes no action, because the next
-                  ' literal lookup already skips any gap.
+                  ' A "*" only records where its match begins, so that it can take more
+                  ' characters later; the next literal lookup already skips any gap.
                   Case "*"
+                     IntLcl_StarIndex = IntLcl_Loop1 + 1
+                     IntLcl_StarPoint = IntLcl_LoopPoint
+                     BlnLcl_AfterStar = True
                      If IntLcl_Loop1 = 0 Then
                         Continue For
                      End If
@@ -372,9 +384,9 @@ Module Mdl_Search
 
                      Dim IntLcl_CompPoint As Integer '比較する位置
 
-                     ' Each literal is searched from the current position onward, not only at it,
-                     ' so any gap may come before it. For example, "a?c" matches both "abc" and
-                     ' "abxc", and the pattern may sit anywhere in the source.
+                     ' Each literal is searched from the current position onward. For example,
+                     ' "a?c" matches "abc" but not "abxc", and the pattern may sit anywhere in the
+                     ' source.
                      IntLcl_CompPoint = StrLcl_Source.IndexOf(StrLcl_SearchArray(IntLcl_Loop1), IntLcl_LoopPoint, IntVal_StringComparison)
 
 
@@ -393,11 +405,34 @@ Module Mdl_Search
                         IntLcl_MatchStart = IntLcl_CompPoint
                      End If
 
+                     ' Only the first part and a part after "*" may lie further on; any other part
+                     ' must start where the "?" before it ended.
+                     If BlnLcl_AfterStar Then
+                        IntLcl_StarPoint += IntLcl_CompPoint - IntLcl_LoopPoint
+                        BlnLcl_AfterStar = False
+                     ElseIf IntLcl_Loop1 > 0 AndAlso IntLcl_CompPoint <> IntLcl_LoopPoint Then
+                        BlnLcl_Miss = True
+                     End If
+
                      ' The next part is looked for after the end of this one, so parts never
                      ' overlap. If "ab" is found at 2, the next part is searched from 4.
                      IntLcl_LoopPoint = IntLcl_CompPoint + StrLcl_SearchArray(IntLcl_Loop1).Length
 
                End Select
+
+               ' On a misplaced part the last "*" takes one character more and the parts after it
+               ' are checked again. Without one, the next attempt starts one after this one.
+               If BlnLcl_Miss Then
+                  IntLcl_StarPoint += 1
+                  If IntLcl_StarIndex = -1 OrElse IntLcl_StarPoint > IntLcl_Length Then
+                     BlnLcl_SuccessFlg = False
+                     IntLcl_LoopPoint = IntLcl_MatchStart + 1
+                     Exit For
+                  End If
+                  IntLcl_LoopPoint = IntLcl_StarPoint
+                  IntLcl_Loop1 = IntLcl_StarIndex - 1
+                  BlnLcl_AfterStar = True
+               End If
 
             Next
 
@@ -418,8 +453,8 @@ Module Mdl_Search
                IntLcl_LoopPoint += 1
             End If
 
-            ' The next attempt begins where the previous one stopped, not one past the previous
-            ' start.
+            ' The next attempt begins where the previous one stopped, which after a misplaced
+            ' part is one past the previous start.
             IntLcl_LoopStartPoint = IntLcl_LoopPoint
 
 
@@ -473,6 +508,12 @@ Module Mdl_Search
          Dim IntLcl_LoopStartPoint As Integer 'チェックループの開始位置
          Dim IntLcl_ChkTmp As Integer
          Dim IntLcl_MatchStart As Integer
+         ' The last "*" met in this attempt: the index of the part after it (-1 when none) and the
+         ' position where that part's match begins.
+         Dim IntLcl_StarIndex As Integer
+         Dim IntLcl_StarPoint As Integer
+         Dim BlnLcl_AfterStar As Boolean
+         Dim BlnLcl_Miss As Boolean
 
          'もしかしたら、【aaaaaaa**bbbbbbb】が入ってくる可能性があるためコメント
          Do
@@ -530,6 +571,8 @@ Module Mdl_Search
             Dim BlnLcl_SuccessFlg As Boolean = True
             IntLcl_LoopPoint = IntLcl_LoopStartPoint
             IntLcl_MatchStart = IntLcl_LoopPoint
+            IntLcl_StarIndex = -1
+            BlnLcl_AfterStar = False
 
             '最大値の場合、抜ける
             If IntLcl_LoopStartPoint > IntLcl_Length - 1 Then
@@ -538,6 +581,7 @@ Module Mdl_Search
 
 
             For IntLcl_Loop1 As Integer = 0 To StrLcl_SearchArray.Length - 1
+               BlnLcl_Miss = False
 
                Select Case StrLcl_SearchArray(IntLcl_Loop1)
 
@@ -554,6 +598,9 @@ Module Mdl_Search
 
 
                   Case "*"
+                     IntLcl_StarIndex = IntLcl_Loop1 + 1
+                     IntLcl_StarPoint = IntLcl_LoopPoint
+                     BlnLcl_AfterStar = True
                      If IntLcl_Loop1 = 0 Then
                         Continue For
                      End If
@@ -579,9 +626,32 @@ Module Mdl_Search
                         IntLcl_MatchStart = IntLcl_CompPoint
                      End If
 
+                     ' Only the first part and a part after "*" may lie further on; any other part
+                     ' must start where the "?" before it ended.
+                     If BlnLcl_AfterStar Then
+                        IntLcl_StarPoint += IntLcl_CompPoint - IntLcl_LoopPoint
+                        BlnLcl_AfterStar = False
+                     ElseIf IntLcl_Loop1 > 0 AndAlso IntLcl_CompPoint <> IntLcl_LoopPoint Then
+                        BlnLcl_Miss = True
+                     End If
+
                      IntLcl_LoopPoint = IntLcl_CompPoint + StrLcl_SearchArray(IntLcl_Loop1).Length
 
                End Select
+
+               ' On a misplaced part the last "*" takes one character more and the parts after it
+               ' are checked again. Without one, the next attempt starts one after this one.
+               If BlnLcl_Miss Then
+                  IntLcl_StarPoint += 1
+                  If IntLcl_StarIndex = -1 OrElse IntLcl_StarPoint > IntLcl_Length Then
+                     BlnLcl_SuccessFlg = False
+                     IntLcl_LoopPoint = IntLcl_MatchStart + 1
+                     Exit For
+                  End If
+                  IntLcl_LoopPoint = IntLcl_StarPoint
+                  IntLcl_Loop1 = IntLcl_StarIndex - 1
+                  BlnLcl_AfterStar = True
+               End If
 
             Next
 

@@ -134,6 +134,8 @@ Partial Public Class CYRIBEXFile
             ' The API returns the low 32 bits of the size and writes the high 32 bits into
             ' IntLoc_WK.
             Dim IntLoc_Low As Integer = GetCompressedFileSizeW(StrLoc_FullFolderName, IntLoc_WK)
+            ' INVALID_FILE_SIZE (-1 here) with an error code set means the call failed.
+            If IntLoc_Low = -1 AndAlso System.Runtime.InteropServices.Marshal.GetLastWin32Error() <> 0 Then Return -1
 
 
             Try

@@ -320,7 +320,7 @@ Partial Public Class CYRIBEXFile
                     '停止ならファイル取得とフォルダー件数取得を停止
                     ElseIf Ev.SearchStop = False AndAlso BlnCls_StopCopyFolder = False Then
                         'ファイルを追加
-                        IntCls_CopyFolder_CopyFileCounter = IntCls_CopyFolder_CopyFileCounter + 1
+                        Interlocked.Increment(IntCls_CopyFolder_CopyFileCounter)
                         ' The counter has already been raised before the copy starts, so a fast
                         ' end callback cannot take it below zero.
                         Dim Cls_OneCopy As CYRIBEXCopyFile
@@ -362,6 +362,8 @@ Partial Public Class CYRIBEXFile
                 End If
 
             Catch ex As Exception
+                ' The final wait must not keep waiting for a file that failed before its copy began.
+                BlnCls_CopyFolder_WaiteCopyFile = False
             End Try
         End Sub
         ''' <summary>
@@ -504,10 +506,10 @@ Partial Public Class CYRIBEXFile
 
                     ' This runs on every end callback, even after a stop. That way the throttle
                     ' loop and the final wait both still see in-flight copies drain to zero.
-                    IntCls_CopyFolder_CopyFileCounter = IntCls_CopyFolder_CopyFileCounter - 1
+                    Interlocked.Decrement(IntCls_CopyFolder_CopyFileCounter)
                     If BlnCls_StopCopyFolder = False Then
                         'ファイルコピーが終了した時に発生
-                        Dim Ev As New CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs(.SourceFileSize, .CopySize, CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr, .SkipData, e.CallbackObj)
+                        Dim Ev As New CYRIBEXCopyFile.CYRIBEXFileCopyEventArgs(.SourceFileSize, .CopySize, .EndStyle, .SkipData, e.CallbackObj)
                         'イベント発生
                         RaiseEvent Event_CopyFolder_FileCopyEnd(Nothing, Ev)
                         '指示があったら停止
@@ -522,10 +524,11 @@ Partial Public Class CYRIBEXFile
                         Ev = Nothing
                         'エラーもしくはユーザー操作停止の場合は停止する
                         If .EndStyle <> CYRIBEXCopyFile.CYRIBEXFileCopy_EndStyle.NoErr AndAlso BlnCls_CopyErrorSkipNoStop = False Then
+                            '処理終了理由設定
+                            ' Recorded before the stop, which would otherwise record UserStop first.
+                            SetEndStyle(.EndStyle)
                             '停止設定
                             StopSet_GetFileCallback(e)
-                            '処理終了理由設定
-                            SetEndStyle(.EndStyle)
                         End If
                     Else
                         '停止設定

@@ -366,8 +366,8 @@ Partial Public Class CYRIBEXFile
                         Me.Cls_File.CreateFolder(StrTempFolder)
                     End If
                 End If
-                ' ストリームオープン
-                Cls_WFs = New System.IO.FileStream(StrVal_FileName, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite)
+                ' ストリームオープン (an existing file is emptied, so no old text is left after the new)
+                Cls_WFs = New System.IO.FileStream(StrVal_FileName, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite)
                 Me.Cls_Sw = New System.IO.StreamWriter(Cls_WFs, encoding:=ClsVal_Encoding)
                 ' The newline set here is what WriteLine appends.
                 Cls_Sw.NewLine = StrVal_NewLineCode ' 改行コードセット

@@ -62,6 +62,28 @@ Public Class RunOptionTests
     End Sub
 
     <Fact>
+    Public Sub Options_WithAStoredCodePageNotListed_StillSaveTheGridAndAnalysis()
+        Dim ClsSaved As ClsSystemMain.CYRIBEXPgSystemCliantInfo = ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
+        Dim ClsInfo As New ClsSystemMain.CYRIBEXPgSystemCliantInfo With {.Int_CsvEncodeing = 1}
+        ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = ClsInfo
+        Try
+            Using DlgOption As New Dialog_Option
+                DlgOption.CallSStyle = Dialog_Option.CallSourceStyle.Style_Main
+                DlgOption.Show()
+                Assert.Equal(-1, DlgOption.Cmb_Encode.SelectedIndex)
+                DlgOption.Cmb_Special_004.SelectedIndex = 3
+                DlgOption.Cmb_Special_007.SelectedIndex = 2
+                DlgOption.OK_Button.PerformClick()
+            End Using
+            Assert.Equal(3, ClsInfo.Int_ResizeGridCount)
+            Assert.Equal(2, ClsInfo.Int_AnalysisNo)
+            Assert.Equal(1, ClsInfo.Int_CsvEncodeing)
+        Finally
+            ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = ClsSaved
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SettingCheck_ShowsTheDialogsSteps_AndFollowsAChangedValue()
         Dim ClsSaved As ClsSystemMain.CYRIBEXPgSystemCliantInfo = ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo
         ClsPub_PgInfo.Cls_SystemInfo.Cls_SystemCliantInfo = New ClsSystemMain.CYRIBEXPgSystemCliantInfo
